@@ -1,0 +1,200 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class EditeurTexteCote
+    Inherits System.Windows.Forms.Form
+
+    'Form remplace la méthode Dispose pour nettoyer la liste des composants.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Requise par le Concepteur Windows Form
+    Private components As System.ComponentModel.IContainer
+
+    Public WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents BoutonValider As System.Windows.Forms.Button
+    Friend WithEvents BoutonAnnuler As System.Windows.Forms.Button
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents BoutonPhi As System.Windows.Forms.Button
+    Friend WithEvents BoutonPLusMoins As System.Windows.Forms.Button
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents OptionSymétrique As System.Windows.Forms.RadioButton
+    Friend WithEvents OptionPourInfo As System.Windows.Forms.RadioButton
+    Friend WithEvents OPtionAbsolue As System.Windows.Forms.RadioButton
+    Friend WithEvents OptionNormale As System.Windows.Forms.RadioButton
+    Friend WithEvents HelpProvider1 As System.Windows.Forms.HelpProvider
+
+    'REMARQUE : la procédure suivante est requise par le Concepteur Windows Form
+    'Elle peut être modifiée à l'aide du Concepteur Windows Form.  
+    'Ne la modifiez pas à l'aide de l'éditeur de code.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(EditeurTexteCote))
+        Me.TextBox1 = New System.Windows.Forms.TextBox()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.BoutonValider = New System.Windows.Forms.Button()
+        Me.BoutonAnnuler = New System.Windows.Forms.Button()
+        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.BoutonPLusMoins = New System.Windows.Forms.Button()
+        Me.BoutonPhi = New System.Windows.Forms.Button()
+        Me.HelpProvider1 = New System.Windows.Forms.HelpProvider()
+        Me.GroupBox2 = New System.Windows.Forms.GroupBox()
+        Me.OptionSymétrique = New System.Windows.Forms.RadioButton()
+        Me.OptionPourInfo = New System.Windows.Forms.RadioButton()
+        Me.OPtionAbsolue = New System.Windows.Forms.RadioButton()
+        Me.OptionNormale = New System.Windows.Forms.RadioButton()
+        Me.GroupBox1.SuspendLayout()
+        Me.GroupBox2.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'TextBox1
+        '
+        Me.TextBox1.Location = New System.Drawing.Point(3, 157)
+        Me.TextBox1.Name = "TextBox1"
+        Me.TextBox1.Size = New System.Drawing.Size(276, 20)
+        Me.TextBox1.TabIndex = 0
+        Me.TextBox1.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'Label1
+        '
+        Me.Label1.Font = New System.Drawing.Font("Microsoft Sans Serif", 14.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label1.Location = New System.Drawing.Point(4, 129)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(276, 25)
+        Me.Label1.TabIndex = 1
+        Me.Label1.Text = "Texte de la cote"
+        Me.Label1.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        '
+        'BoutonValider
+        '
+        Me.BoutonValider.Location = New System.Drawing.Point(157, 183)
+        Me.BoutonValider.Name = "BoutonValider"
+        Me.BoutonValider.Size = New System.Drawing.Size(96, 24)
+        Me.BoutonValider.TabIndex = 2
+        Me.BoutonValider.Text = "VALIDER"
+        '
+        'BoutonAnnuler
+        '
+        Me.BoutonAnnuler.Location = New System.Drawing.Point(64, 183)
+        Me.BoutonAnnuler.Name = "BoutonAnnuler"
+        Me.BoutonAnnuler.Size = New System.Drawing.Size(96, 24)
+        Me.BoutonAnnuler.TabIndex = 3
+        Me.BoutonAnnuler.Text = "ANNULER"
+        '
+        'GroupBox1
+        '
+        Me.GroupBox1.Controls.Add(Me.BoutonPLusMoins)
+        Me.GroupBox1.Controls.Add(Me.BoutonPhi)
+        Me.GroupBox1.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.GroupBox1.Location = New System.Drawing.Point(8, 33)
+        Me.GroupBox1.Name = "GroupBox1"
+        Me.GroupBox1.Size = New System.Drawing.Size(152, 64)
+        Me.GroupBox1.TabIndex = 4
+        Me.GroupBox1.TabStop = False
+        Me.GroupBox1.Text = "Caractères spéciaux"
+        '
+        'BoutonPLusMoins
+        '
+        Me.BoutonPLusMoins.Location = New System.Drawing.Point(88, 24)
+        Me.BoutonPLusMoins.Name = "BoutonPLusMoins"
+        Me.BoutonPLusMoins.Size = New System.Drawing.Size(24, 24)
+        Me.BoutonPLusMoins.TabIndex = 1
+        Me.BoutonPLusMoins.Text = "+"
+        '
+        'BoutonPhi
+        '
+        Me.BoutonPhi.Location = New System.Drawing.Point(40, 24)
+        Me.BoutonPhi.Name = "BoutonPhi"
+        Me.BoutonPhi.Size = New System.Drawing.Size(24, 24)
+        Me.BoutonPhi.TabIndex = 0
+        Me.BoutonPhi.Text = "F"
+        '
+        'GroupBox2
+        '
+        Me.GroupBox2.Controls.Add(Me.OptionNormale)
+        Me.GroupBox2.Controls.Add(Me.OptionSymétrique)
+        Me.GroupBox2.Controls.Add(Me.OptionPourInfo)
+        Me.GroupBox2.Controls.Add(Me.OPtionAbsolue)
+        Me.GroupBox2.Location = New System.Drawing.Point(169, 7)
+        Me.GroupBox2.Name = "GroupBox2"
+        Me.GroupBox2.Size = New System.Drawing.Size(110, 119)
+        Me.GroupBox2.TabIndex = 5
+        Me.GroupBox2.TabStop = False
+        Me.GroupBox2.Text = "OPTIONS"
+        '
+        'OptionSymétrique
+        '
+        Me.OptionSymétrique.AutoSize = True
+        Me.OptionSymétrique.Location = New System.Drawing.Point(7, 96)
+        Me.OptionSymétrique.Name = "OptionSymétrique"
+        Me.OptionSymétrique.Size = New System.Drawing.Size(77, 17)
+        Me.OptionSymétrique.TabIndex = 2
+        Me.OptionSymétrique.TabStop = True
+        Me.OptionSymétrique.Text = "Symétrique"
+        Me.OptionSymétrique.UseVisualStyleBackColor = True
+        '
+        'OptionPourInfo
+        '
+        Me.OptionPourInfo.AutoSize = True
+        Me.OptionPourInfo.Location = New System.Drawing.Point(6, 73)
+        Me.OptionPourInfo.Name = "OptionPourInfo"
+        Me.OptionPourInfo.Size = New System.Drawing.Size(68, 17)
+        Me.OptionPourInfo.TabIndex = 1
+        Me.OptionPourInfo.TabStop = True
+        Me.OptionPourInfo.Text = "Pour Info"
+        Me.OptionPourInfo.UseVisualStyleBackColor = True
+        '
+        'OPtionAbsolue
+        '
+        Me.OPtionAbsolue.AutoSize = True
+        Me.OPtionAbsolue.Location = New System.Drawing.Point(7, 48)
+        Me.OPtionAbsolue.Name = "OPtionAbsolue"
+        Me.OPtionAbsolue.Size = New System.Drawing.Size(95, 17)
+        Me.OPtionAbsolue.TabIndex = 0
+        Me.OPtionAbsolue.TabStop = True
+        Me.OPtionAbsolue.Text = "Valeur absolue"
+        Me.OPtionAbsolue.UseVisualStyleBackColor = True
+        '
+        'OptionNormale
+        '
+        Me.OptionNormale.AutoSize = True
+        Me.OptionNormale.Location = New System.Drawing.Point(7, 25)
+        Me.OptionNormale.Name = "OptionNormale"
+        Me.OptionNormale.Size = New System.Drawing.Size(64, 17)
+        Me.OptionNormale.TabIndex = 3
+        Me.OptionNormale.TabStop = True
+        Me.OptionNormale.Text = "Normale"
+        Me.OptionNormale.UseVisualStyleBackColor = True
+        '
+        'EditeurTexteCote
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(287, 209)
+        Me.Controls.Add(Me.GroupBox2)
+        Me.Controls.Add(Me.GroupBox1)
+        Me.Controls.Add(Me.BoutonAnnuler)
+        Me.Controls.Add(Me.BoutonValider)
+        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.TextBox1)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.KeyPreview = True
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "EditeurTexteCote"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "COTATION"
+        Me.GroupBox1.ResumeLayout(False)
+        Me.GroupBox2.ResumeLayout(False)
+        Me.GroupBox2.PerformLayout()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+End Class

@@ -1,0 +1,5 @@
+Partial Public Class Planche
+    Inherits System.Windows.Forms.Form
+
+
+End Class

@@ -1,0 +1,53 @@
+Partial Class QuatreVues
+	Inherits System.Windows.Forms.Form
+
+	Friend WithEvents MnuModifCercleRayon As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuModifCercleSens As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuModifCercleOrientation As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuPrincipal As System.Windows.Forms.MainMenu
+	Friend WithEvents MnuOptions As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuPointPointage As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuCréationPointCoordonnées As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuModifCercleRepérage As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuModifCercleFermer As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuModifCercleOrigine As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuModifCercleExtrémité As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuModifCercleComplément As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuPlan As System.Windows.Forms.ContextMenu
+	Friend WithEvents MnuCréationPlanDirection As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuCréationPlan3points As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuCréationPlanCercle As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuCréationPlanParallèle As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuCréationDroiteIntersection As System.Windows.Forms.MenuItem
+    Friend WithEvents HelpProvider1 As System.Windows.Forms.HelpProvider
+	Friend WithEvents MnuPointProjection As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuCréationCercleConcentrique As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuCourbeHélice As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuSurfaceRévolution As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuCréationPlanPerpendiculaire As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuModifDroite As System.Windows.Forms.ContextMenu
+	Friend WithEvents MnuModifDroiteOrigine As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuModifDroiteExtrémité As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuModifDroiteLongueur As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuModifDroiteSens As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuModifCourbeMiCôSurf As System.Windows.Forms.ContextMenu
+	Friend WithEvents MnuModifCourbeMiCôSurfSens As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuModifCourbeMiCôSurfPoint As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuModifCourbeMiCôSurfSegmenter As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuModifCourbeBézier As System.Windows.Forms.ContextMenu
+	Friend WithEvents MnuModifBézierRemplacer As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuModifBézierSens As System.Windows.Forms.MenuItem
+	Friend WithEvents BarreOutils As System.Windows.Forms.ToolBar
+	Friend WithEvents BoutonPoint As System.Windows.Forms.ToolBarButton
+	Friend WithEvents BoutonDroite As System.Windows.Forms.ToolBarButton
+	Friend WithEvents BoutonCercle As System.Windows.Forms.ToolBarButton
+	Friend WithEvents BoutonCourbe As System.Windows.Forms.ToolBarButton
+	Friend WithEvents BoutonSurface As System.Windows.Forms.ToolBarButton
+	Friend WithEvents BoutonPlan As System.Windows.Forms.ToolBarButton
+	Friend WithEvents BoutonVue As System.Windows.Forms.ToolBarButton
+	Friend WithEvents MnuVuePerspective As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuVue As System.Windows.Forms.ContextMenu
+	Friend WithEvents MnuAffichage As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuAffichageEffacer As System.Windows.Forms.MenuItem
+	Friend WithEvents MnuAffichageRappeler As System.Windows.Forms.MenuItem
+End Class
