@@ -192,10 +192,10 @@ Partial Public Class Dessin
 
         Pinceau.DashStyle = DashStyle.Solid
         ' The cross spans TailleDesPoints times Zoom on each side of the point.
-        Graphique.DrawLine(Pinceau, H0 + dH + Pt0.X * RapportGlobal - TailleDesPoints * Zoom, (V0 - dV) - Pt0.Y * RapportGlobal, _
-                                    H0 + dH + Pt0.X * RapportGlobal + TailleDesPoints * Zoom, (V0 - dV) - Pt0.Y * RapportGlobal)
-        Graphique.DrawLine(Pinceau, H0 + dH + Pt0.X * RapportGlobal, (V0 - dV) - Pt0.Y * RapportGlobal - TailleDesPoints * Zoom, _
-                                    H0 + dH + Pt0.X * RapportGlobal, (V0 - dV) - Pt0.Y * RapportGlobal + TailleDesPoints * Zoom)
+        Graphique.DrawLine(Pinceau, CSng(H0 + dH + Pt0.X * RapportGlobal - TailleDesPoints * Zoom), CSng((V0 - dV) - Pt0.Y * RapportGlobal), _
+                                    CSng(H0 + dH + Pt0.X * RapportGlobal + TailleDesPoints * Zoom), CSng((V0 - dV) - Pt0.Y * RapportGlobal))
+        Graphique.DrawLine(Pinceau, CSng(H0 + dH + Pt0.X * RapportGlobal), CSng((V0 - dV) - Pt0.Y * RapportGlobal - TailleDesPoints * Zoom), _
+                                    CSng(H0 + dH + Pt0.X * RapportGlobal), CSng((V0 - dV) - Pt0.Y * RapportGlobal + TailleDesPoints * Zoom))
         Pinceau.Dispose()
 
     End Function

@@ -200,7 +200,7 @@ Partial Module ModuleGéométrie
         Dim CLT As New Collection
         ' The points keep the order of the parameters returned by Uplan.
         For Each u As Double In Col
-            CLT.Add(Crb.Item(u))
+            CLT.Add(Crb.PointU(u))
         Next
 
         IntCrbPln = CLT
@@ -231,14 +231,14 @@ Partial Module ModuleGéométrie
                     ' Hits on the border rows go to the front of the three collections, so
                     ' assembly starts from a surface edge and open polylines run edge to edge.
                     If i = 0 Or i = UBound(Surf.Trame, 1) Then
-                        IntPts.Add(TrameLine.Item(u), Before:=1)
+                        IntPts.Add(TrameLine.PointU(u), Before:=1)
                         ' UCrb and VCrb hold grid coordinates (row i, column j+u), not space
                         ' coordinates. Chaining measures distance in this grid, so it does not
                         ' depend on the scale of the surface.
                         UCrb.Add(i, Before:=1)
                         VCrb.Add(j + u, Before:=1)
                     Else
-                        IntPts.Add(TrameLine.Item(u))
+                        IntPts.Add(TrameLine.PointU(u))
                         UCrb.Add(i)
                         VCrb.Add(j + u)
                     End If
@@ -253,11 +253,11 @@ Partial Module ModuleGéométrie
                 u = TrameLine.Uplan(Pln)
                 If u >= 0 And u <= 1 Then
                     If j = 0 Or j = UBound(Surf.Trame, 2) Then
-                        IntPts.Add(TrameLine.Item(u), Before:=1)
+                        IntPts.Add(TrameLine.PointU(u), Before:=1)
                         UCrb.Add(i + u, Before:=1)
                         VCrb.Add(j, Before:=1)
                     Else
-                        IntPts.Add(TrameLine.Item(u))
+                        IntPts.Add(TrameLine.PointU(u))
                         UCrb.Add(i + u)
                         VCrb.Add(j)
                     End If
@@ -332,13 +332,13 @@ Partial Module ModuleGéométrie
         '___Collecte des points d'intersection sur les segments
         IntBzrPln = New Collection
         For i = 1 To Bzr.NbPoints - 1
-            Seg.Pt0 = Bzr.Item(i)
-            Seg.Pt1 = Bzr.Item(i + 1)
+            Seg.Pt0 = Bzr.Points(i)
+            Seg.Pt1 = Bzr.Points(i + 1)
             Abs = Seg.Uplan(Pln)
             ' The lower bound is exclusive, so a plane through a shared vertex gives that point
             ' once, from the segment ending there. The first vertex is never reported.
             If Abs > Seg.u0 And Abs <= Seg.u1 Then
-                IntBzrPln.Add(Seg.Item(Abs))
+                IntBzrPln.Add(Seg.PointU(Abs))
             End If
         Next
     End Function
@@ -480,7 +480,7 @@ Partial Module ModuleGéométrie
         PerpendiculaireCommune = New Droite(0, 1)
         PerpendiculaireCommune.Pt0 = IntDrtPln(Drt1, Pln)
         Dim u As Double = Drt2.Upoint(PerpendiculaireCommune.Pt0)
-        PerpendiculaireCommune.Pt1 = Drt2.Item(u)
+        PerpendiculaireCommune.Pt1 = Drt2.PointU(u)
     End Function
 #End Region
 End Module

@@ -501,7 +501,7 @@ fin:
         ''' <remarks>
         ''' Le Cercle déplacé par Matrice transformation puis par Vecteur (rotation / Repère)
         ''' </remarks>
-        Public ReadOnly Property MontageRapide(Mat(,) As Double, Vect As Vecteur) As Cercle
+        Public ReadOnly Property MontageRapide(Mat(,) As Double, Optional Vect As Vecteur = Nothing) As Cercle
             Get
                 Dim D As Coordonnées
                 MontageRapide = New Cercle(Alpha0, Alpha1)

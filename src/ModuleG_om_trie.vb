@@ -5,7 +5,11 @@ Partial Module ModuleGéométrie
     Public AxeY As New Coordonnées(0, 30, 0)
     Public AxeZ As New Coordonnées(0, 0, 30)
 
-    Public Function Déplace(ByVal Position As Coordonnées, ByVal Matrice As Double(,), ByVal Vecteur As Vecteur) As Coordonnées
+    Public Sub MessageErreur(ByVal Message As String)
+        MsgBox(Message, MsgBoxStyle.Exclamation)
+    End Sub
+
+    Public Function Déplace(ByVal Position As Coordonnées, ByVal Matrice As Double(,), Optional ByVal Vecteur As Vecteur = Nothing) As Coordonnées
         'Déplacement d'un point avec changement du trièdre de référence
         If Matrice Is Nothing Then Return Position
         Dim Resultat As New Coordonnées
@@ -21,7 +25,7 @@ Partial Module ModuleGéométrie
         Return Resultat
     End Function
 
-    Public Function Replace(ByVal Position As Coordonnées, ByVal Matrice As Double(,), ByVal Vecteur As Vecteur) As Coordonnées
+    Public Function Replace(ByVal Position As Coordonnées, ByVal Matrice As Double(,), Optional ByVal Vecteur As Vecteur = Nothing) As Coordonnées
         'Replacement d'un point dans le précédent trièdre (identique à la multiplication par l'inverse de la matrice)
         Dim Intermédiaire, Resultat As Coordonnées
         Intermédiaire.X = Position.X - Vecteur.X
@@ -35,7 +39,7 @@ Partial Module ModuleGéométrie
         Return Resultat
     End Function
 
-    Public Function Monter(ByVal Entité As Object, ByVal Matrice As Object, ByVal Vecteur As Vecteur) As Object
+    Public Function Monter(ByVal Entité As Object, ByVal Matrice As Object, Optional ByVal Vecteur As Vecteur = Nothing) As Object
         'Construction de l'objet déplacé dans un nouveau trièdre de référence   
         Dim Crd As Coordonnées
         Dim ZéroVect As New Vecteur(0, 0, 0)
@@ -165,7 +169,7 @@ Partial Module ModuleGéométrie
         Return Élément
     End Function
 
-    Public Function Démonter(ByVal Entité As Object, ByVal Matrice As Object, ByVal Vecteur As Vecteur) As Object
+    Public Function Démonter(ByVal Entité As Object, ByVal Matrice As Object, Optional ByVal Vecteur As Vecteur = Nothing) As Object
         'Construction de l'objet d'origine à partir du nouveau trièdre de référence   
         Dim Crd As Coordonnées
         Dim ZéroVect As New Vecteur(0, 0, 0)

@@ -273,4 +273,26 @@ Partial Module ModuleGéométrie
 
     End Structure
 
+    ''' <summary>
+    ''' Valeurs de Cote.Type tracées par Dessin
+    ''' </summary>
+    Public Enum IdCote As Byte
+        absolue = 1
+        Rayon = 2
+        Abscisse = 11
+        ordonnée = 12
+    End Enum
+
+    ''' <summary>
+    ''' Valeurs de Cote.Type lues dans les fichiers MiCôPlan 3
+    ''' </summary>
+    Public Enum TypeCote As Byte
+        CoteSegment = 1
+        CoteDroiteDroite = 2
+        CoteParallèle = 31
+        CoteIntersection = 32
+        CoteRayonD = 41
+        CoteRayonA = 42
+    End Enum
+
 End Module

@@ -50,8 +50,7 @@ Partial Public Class Planche
             EAngle.Dispose()
         End If
     End Sub
-    Dim Où As Coordonnées, Sauf As Collection, Dans As Collection,
-    Près As Double, Entités As String, Alignement As Byte
+    Dim Où As Coordonnées
     Private Sub MnuDéplacementSymétrie_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuDéplacementSymétrie.Click
         Mode = "Déplacement Symétrie"
         AfficheInfoBulle("SYMETRIE: Sélectionner une droite")

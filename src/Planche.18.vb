@@ -44,9 +44,9 @@ Partial Public Class Planche
                     ' centre gives 0, and the update below is then skipped.
                     Cercle1.Rayon = DistPP(Cercle1.Centre.Coor, New Coordonnées(X, Y, Z))
                 ElseIf TypEdit = 2 Then 'ALPHA0
-                    Cercle1.Alpha0 = Cercle1.u(New Coordonnées(X, Y, Z))
+                    Cercle1.Alpha0 = Cercle1.AlphaPoint(New Coordonnées(X, Y, Z))
                 ElseIf TypEdit = 3 Then 'ALPHA1
-                    Cercle1.Alpha1 = Cercle1.u(New Coordonnées(X, Y, Z))
+                    Cercle1.Alpha1 = Cercle1.AlphaPoint(New Coordonnées(X, Y, Z))
                 End If
                 'Mise à jour  -  Cercle
                 If Cercle1.Rayon > 0 Then
@@ -179,7 +179,7 @@ Partial Public Class Planche
                         Case "Vallevo.ModuleGéométrie+Cercle"
                             Dim VersCin As Cercle = Symbole1.LienRéférent.Item(3)
                             Dim élément As New Coordonnées(H, V, Dessin1.Profondeur)
-                            Dim U As Double = VersCin.u(élément)
+                            Dim U As Double = VersCin.AlphaPoint(élément)
                             'Si Point est entre Alpha0 et Alpha1: dépôser le Point
                             If (U > VersCin.Alpha0 And U < VersCin.Alpha1) Or (U > VersCin.Alpha1 And U < VersCin.Alpha0) Then
                                 élément = VersCin.PointAlpha(U)
@@ -215,7 +215,7 @@ Partial Public Class Planche
                         Case "Vallevo.ModuleGéométrie+Cercle"
                             Dim VersCin As Cercle = Symbole1.LienPrincipal.Item(3)
                             Dim élément As New Coordonnées(H, V, Dessin1.Profondeur)
-                            Dim U As Double = VersCin.u(élément)
+                            Dim U As Double = VersCin.AlphaPoint(élément)
                             'Si Point est entre Alpha0 et Alpha1: dépôser le Point
                             If (U > VersCin.Alpha0 And U < VersCin.Alpha1) Or (U > VersCin.Alpha1 And U < VersCin.Alpha0) Then
                                 élément = VersCin.PointAlpha(U)

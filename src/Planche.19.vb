@@ -152,7 +152,7 @@ Partial Public Class Planche
         '       edition du paramètre u d'un cercle 2D
         If Defpoint(X, Y, Z, H, V) Then
             ' The start angle becomes the circle parameter of the clicked point.
-            Cercle1.Alpha0 = Cercle1.u(New Coordonnées(X, Y, Z))
+            Cercle1.Alpha0 = Cercle1.AlphaPoint(New Coordonnées(X, Y, Z))
             Cercle1.Valider()
             EntitésSélectionnées = New Collection
             Voir(Cercle1)
@@ -171,7 +171,7 @@ Partial Public Class Planche
         '       edition de l extrémité d'un cercle 2D
         If Defpoint(X, Y, Z, H, V) Then
             ' The end angle becomes the circle parameter of the clicked point.
-            Cercle1.Alpha1 = Cercle1.u(New Coordonnées(X, Y, Z))
+            Cercle1.Alpha1 = Cercle1.AlphaPoint(New Coordonnées(X, Y, Z))
             Cercle1.Valider()
             EntitésSélectionnées = New Collection
             Voir(Cercle1)

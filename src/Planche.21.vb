@@ -207,13 +207,13 @@ Partial Public Class Planche
                             'les nouvelles coordonnées à Profondeur de la Planche
                             'mais le 2D est contraint par la fonction Monter()
                             P = Nothing
-                            For j = 1 To L.Lieu.Count
+                            For j As Integer = 1 To L.Lieu.Count
                                 P = CType(L.Lieu(j), Coordonnées)
                                 P.Z = Dessin1.Profondeur
                                 ModuleGlobal.CourbeLT1.Lieu.Add(P)
                             Next
 
-                            For j = 1 To L.Tangentes0.Count
+                            For j As Integer = 1 To L.Tangentes0.Count
                                 P = CType(L.Tangentes0(j), Coordonnées)
                                 ' Tangents are directions, not positions. Their Z is set to 0,
                                 ' while Lieu points take the sheet depth, so the tangents stay
@@ -222,7 +222,7 @@ Partial Public Class Planche
                                 ModuleGlobal.CourbeLT1.Tangentes0.Add(P)
                             Next
 
-                            For j = 1 To L.Tangentes1.Count
+                            For j As Integer = 1 To L.Tangentes1.Count
                                 P = CType(L.Tangentes1(j), Coordonnées)
                                 P.Z = 0
                                 ModuleGlobal.CourbeLT1.Tangentes1.Add(P)
@@ -247,7 +247,7 @@ Partial Public Class Planche
                             C = CType(Monter(B, Dessin1.Matrice, Nothing), Bézier)
                             ModuleGlobal.Bézier1 = New Bézier(New Collection)
                             P = Nothing
-                            For j = 1 To C.Réseau.Count
+                            For j As Integer = 1 To C.Réseau.Count
                                 P = CType(C.Réseau(j), Coordonnées)
                                 P.Z = Dessin1.Profondeur
                                 ModuleGlobal.Bézier1.Réseau.Add(P)

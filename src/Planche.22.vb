@@ -52,12 +52,12 @@ Partial Public Class Planche
                     Dim C As Cercle = Monter(Elément, DS1.Matrice)
                     If DistPP(P, C.PointAlpha(C.Alpha0)) < DistPP(P, C.PointAlpha(C.Alpha1)) Then
                         ' Every point is added here, so the near end repeats the joint point.
-                        For J = 1 To C.Points.Count
+                        For J As Integer = 1 To C.Points.Count
                             ContourZone.Add(New Point3D(C.Points(J)))
                         Next
                         AjouteContour = Replace(C.Points(C.Points.Count), DS1.Matrice)
                     Else
-                        For J = C.Points.Count To 1 Step -1
+                        For J As Integer = C.Points.Count To 1 Step -1
                             ContourZone.Add(New Point3D(C.Points(J)))
                         Next
                         AjouteContour = Replace(C.Points(1), DS1.Matrice)
@@ -66,12 +66,12 @@ Partial Public Class Planche
                 Case "Vallevo.ModuleGéométrie+Bézier"
                     Dim C As Bézier = Monter(Elément, DS1.Matrice)
                     If DistPP(P, C.Lieu(1)) < DistPP(P, C.Lieu(C.Lieu.Count)) Then
-                        For J = 1 To C.Lieu.Count
+                        For J As Integer = 1 To C.Lieu.Count
                             ContourZone.Add(New Point3D(C.Lieu(J)))
                         Next
                         AjouteContour = Replace(C.Lieu(C.Lieu.Count), DS1.Matrice)
                     Else
-                        For J = C.Lieu.Count To 1 Step -1
+                        For J As Integer = C.Lieu.Count To 1 Step -1
                             ContourZone.Add(New Point3D(C.Lieu(J)))
                         Next
                         AjouteContour = Replace(C.Lieu(1), DS1.Matrice)
@@ -80,12 +80,12 @@ Partial Public Class Planche
                 Case "Vallevo.ModuleGéométrie+CourbeLT"
                     Dim C As CourbeLT = Monter(Elément, DS1.Matrice)
                     If DistPP(P, C.Points(1)) < DistPP(P, C.Points(C.Points.Count)) Then
-                        For J = 1 To C.Points.Count
+                        For J As Integer = 1 To C.Points.Count
                             ContourZone.Add(New Point3D(C.Points(J)))
                         Next
                         AjouteContour = Replace(C.Points(C.Points.Count), DS1.Matrice)
                     Else
-                        For J = C.Points.Count To 1 Step -1
+                        For J As Integer = C.Points.Count To 1 Step -1
                             ContourZone.Add(New Point3D(C.Points(J)))
                         Next
                         AjouteContour = Replace(C.Points(1), DS1.Matrice)
@@ -101,21 +101,21 @@ Partial Public Class Planche
 
                 Case "Vallevo.ModuleGéométrie+Cercle"
                     Dim C As Cercle = Monter(Elément, DS1.Matrice)
-                    For J = 1 To C.Points.Count
+                    For J As Integer = 1 To C.Points.Count
                         ContourZone.Add(New Point3D(C.Points(J)))
                     Next
                     AjouteContour = Replace(C.Points(C.Points.Count), DS1.Matrice)
 
                 Case "Vallevo.ModuleGéométrie+Bézier"
                     Dim C As Bézier = Monter(Elément, DS1.Matrice)
-                    For J = 1 To C.Lieu.Count
+                    For J As Integer = 1 To C.Lieu.Count
                         ContourZone.Add(New Point3D(C.Lieu(J)))
                     Next
                     AjouteContour = Replace(C.Lieu(C.Lieu.Count), DS1.Matrice)
 
                 Case "Vallevo.ModuleGéométrie+CourbeLT"
                     Dim C As CourbeLT = Monter(Elément, DS1.Matrice)
-                    For J = 1 To C.Points.Count
+                    For J As Integer = 1 To C.Points.Count
                         ContourZone.Add(New Point3D(C.Points(J)))
                     Next
                     AjouteContour = Replace(C.Points(C.Points.Count), DS1.Matrice)
@@ -144,7 +144,7 @@ Partial Public Class Planche
             Dim DistMin As Double = 1000000000
             InxContour = 0
             ' rechercher l'élément dont une extrémité est la plus proche du dernier ajouté
-            For J = 1 To Contour.Count
+            For J As Integer = 1 To Contour.Count
                 C = Contour(J)
                 Select Case C.GetType.ToString
                     Case "Vallevo.ModuleGéométrie+Droite"

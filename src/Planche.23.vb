@@ -123,7 +123,7 @@ Partial Public Class Planche
                     If y >= A.u0 And y <= A.u1 Then
                         ' Crossings are stored as parameters along the hatch line so they can be
                         ' sorted along it.
-                        Uhachure = Ha.Upoint(A.Point(y))
+                        Uhachure = Ha.Upoint(A.PointU(y))
                         If Inter.Count = 0 Then
                             Inter.Add(Uhachure)
                         Else
@@ -145,8 +145,8 @@ Partial Public Class Planche
             For i = 1 To Inter.Count Step 2
                 If i + 1 <= Inter.Count Then
                     Dim Lhachure As New Droite(0, 1)
-                    Lhachure.Pt0 = Ha.Point(Inter.Item(i))
-                    Lhachure.Pt1 = Ha.Point(Inter.Item(i + 1))
+                    Lhachure.Pt0 = Ha.PointU(Inter.Item(i))
+                    Lhachure.Pt1 = Ha.PointU(Inter.Item(i + 1))
                     Lhachure.Visible = True
                     ' The span is converted back through Démonter before storage. Lien groups
                     ' every span under one figure.

@@ -177,10 +177,9 @@ Partial Public Class Planche
     ''' </summary>
     Dim Près#
     ''' <summary>
-    ''' The $ suffix makes Chaine and Entités String fields that start as Nothing.
+    ''' The $ suffix makes Chaine a String field that starts as Nothing.
     ''' </summary>
     Dim Chaine$
-    Dim Entités$
     Dim D1 As Droite
     Dim D2 As Droite
     Dim D3 As Droite

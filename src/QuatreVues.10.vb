@@ -202,7 +202,7 @@ Partial Public Class QuatreVues
                 ' u is clamped to [0, 1], so 1.3 becomes 1 and -0.2 becomes 0.
                 If u < 0.0# Then u = 0.0#
                 If u > 1.0# Then u = 1.0#
-                CourbeLT1 = Surface1.Iso(u)
+                CourbeLT1 = Surface1.IsoU(u)
                 Géométrie.Add(CourbeLT1)
                 Call PetitPoucet()
                 Call Refresh()

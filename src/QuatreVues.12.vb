@@ -1,6 +1,7 @@
 Imports System.Math
 Partial Public Class QuatreVues
     Inherits System.Windows.Forms.Form
+    Private Génératrice1 As Object, Génératrice2 As Object, TypeGénératrice1 As String
 
     Private Sub Moulure()
         Dim Type$ = "Droite Cercle Courbe MiCô Courbe de Bézier"

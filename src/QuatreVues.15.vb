@@ -3,7 +3,8 @@ Option Explicit On
 Imports Vallevo.ModuleGéométrie
 Partial Public Class QuatreVues
 	Inherits System.Windows.Forms.Form
-	
+	Private Const Ok3D As Double = 0.3
+	Private Const Point_Origine_Droite As Byte = 0, Point_Extrémité_Droite As Byte = 1, Segment_Droite As Byte = 10
 	
 	Private Sub EditerExtrémitéCercle()
 		Dim Qui As String

@@ -128,7 +128,7 @@ Partial Public Class QuatreVues
                         End If
                     Case "Courbe MiCô"
                         ' Same rule as the Bézier curve: any pending ValidX, ValidY or ValidZ
-                        ' sends Enter to CourbeCôme instead of finishing the curve.
+                        ' sends Enter to CourbeDalrator instead of finishing the curve.
                         If Not ValidX And Not ValidY And Not ValidZ Then
                             ' Valider and the add to Géométrie run only after Tangenter has
                             ' succeeded.
@@ -141,7 +141,7 @@ Partial Public Class QuatreVues
                             Else
                                 MsgBox("Le lieu des points de passage n'est pas valide", MsgBoxStyle.Information, "ATTENTION")
                             End If
-                        Else : CourbeCôme(Nothing, 0, 0, 0)
+                        Else : CourbeDalrator(Nothing, 0, 0, 0)
                         End If
                     Case "Editer Courbe MiCô"
                         CourbeLT1.Valider()

@@ -66,7 +66,7 @@ Partial Public Class QuatreVues
             Case "Courbe de Bézier"
                 CourbeBézier(Vue, X, Y, Z)
             Case "Courbe MiCô"
-                CourbeCôme(Vue, X, Y, Z)
+                CourbeDalrator(Vue, X, Y, Z)
             Case "Courbe intersection"
                 CourbesIntersection()
             Case "Courbe hélice"
@@ -79,7 +79,7 @@ Partial Public Class QuatreVues
             Case "Carreau de Bézier"
                 SurfaceBézier()
             Case "Surface MiCô"
-                SurfaceCôme()
+                SurfaceDalrator()
             Case "Tuyau"
                 Tuyau()
             Case "Révolution"

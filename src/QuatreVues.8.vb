@@ -200,7 +200,7 @@ Partial Public Class QuatreVues
                         ' u is held to 0..1. For example, 1.3 becomes 1 and -0.2 becomes 0.
                         If u < 0 Then u = 0
                         If u > 1 Then u = 1
-                        Point1 = New Point3D(CourbeLT1.Point(u))
+                        Point1 = New Point3D(CourbeLT1.PointU(u))
                     Else
                         EntitésSélectionnées = New Collection
                         Me.Refresh()
@@ -349,7 +349,7 @@ Partial Public Class QuatreVues
                 Droite1 = Nothing
             End If
             If Cercle1.Visible Then
-                Point2 = New Point3D(Cercle1.PointAlpha(Cercle1.AnglePoint(Point1.Coor)))
+                Point2 = New Point3D(Cercle1.PointAlpha(Cercle1.AlphaPoint(Point1.Coor)))
                 Géométrie.Add(Point2)
                 Call PetitPoucet()
                 Call Refresh()

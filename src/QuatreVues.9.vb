@@ -218,8 +218,8 @@ Partial Public Class QuatreVues
             ' Same segment search over the Bézier's points, up to NbPoints.
             Do
                 i += 1
-                g.Pt0 = Bézier1.Item(i)
-                g.Pt1 = Bézier1.Item(i + 1)
+                g.Pt0 = Bézier1.Points(i)
+                g.Pt1 = Bézier1.Points(i + 1)
                 u = g.Upoint(Où)
             Loop Until i = Bézier1.NbPoints - 1 Or (u >= 0 And u <= 1)
             Dim t As New ModuleGéométrie.Vecteur(g.Pt0, g.Pt1)

@@ -193,11 +193,11 @@ Public Class Vue
             Y = (e.Y - Vdown) / Echelle
             Vdown = e.Y
             ' Y is negated because screen y grows downward.
-            Pt = New Coordonnées(X, -Y)
+            Pt = New Coordonnées(X, -Y, 0)
             Pt = Replace(Pt, Matrice)
             RaiseEvent Focalisée(Pt.X, Pt.Y, Pt.Z)
         Else    ' Position de la souris dans le repère de la vue
-            Pt = New Coordonnées(e.X - H0, PictureBox1.Height - (e.Y + V0))
+            Pt = New Coordonnées(e.X - H0, PictureBox1.Height - (e.Y + V0), 0)
             Pt = Replace(Pt, Matrice)
             RaiseEvent Bougée(Pt.X / Echelle, Pt.Y / Echelle, Pt.Z / Echelle)
         End If
