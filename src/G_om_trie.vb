@@ -153,9 +153,9 @@ Partial Module ModuleGéométrie
                     Case "Vallevo.ModuleGéométrie+CourbeLT"
                         Dim CLT As CourbeLT = Géométrie(Dans(i))
                         Dim NewOù As Coordonnées
-                        If InStr(Quoi, "Courbe JaltaRio") > 0 Then
+                        If InStr(Quoi, "Courbe MiCô") > 0 Then
                             DIST = DistDrtCLT(DClick, CLT, NewOù)
-                            If DIST < D Then D = DIST : j = Dans(i) : WtsP = "Courbe JaltaRio" : Où = NewOù
+                            If DIST < D Then D = DIST : j = Dans(i) : WtsP = "Courbe MiCô" : Où = NewOù
                         End If
                         ' Guards Points(1) and Points(Count) against an empty point list.
                         If InStr(Quoi, "Origine") > 0 And CLT.Points.Count > 0 Then
@@ -185,12 +185,12 @@ Partial Module ModuleGéométrie
                             Next ra
                         End If
                     Case "Vallevo.ModuleGéométrie+Surface"
-                        If InStr(Quoi, "Surface JaltaRio") > 0 Then
+                        If InStr(Quoi, "Surface MiCô") > 0 Then
                             Dim SB As Surface = Géométrie(Dans(i))
                             For ra As Integer = 0 To UBound(SB.Trame, 1)
                                 For co As Integer = 0 To UBound(SB.Trame, 2)
                                     DIST = DistPD(SB.Trame(ra, co), DClick)
-                                    If DIST < D Then D = DIST : j = Dans(i) : WtsP = "Surface JaltaRio" : Où = SB.Trame(ra, co)
+                                    If DIST < D Then D = DIST : j = Dans(i) : WtsP = "Surface MiCô" : Où = SB.Trame(ra, co)
                                 Next co
                             Next ra
                         End If
@@ -272,7 +272,7 @@ FINDESTHEMES:
             If DIST < D Then D = DIST : TypEdit = 1 : IdEdit = i
         Next i
         DIST = DistPD(Crc.Centre.Coor, DClick)
-        If DIST < D Then TypEdit = 0 : IdEdit = 0
+        If DIST < D Then D = DIST : TypEdit = 0 : IdEdit = 0
         DIST = DistPD(Crc.Points(2), DClick)
         If DIST < D Then D = DIST : TypEdit = 2 : IdEdit = 2
         DIST = DistPD(Crc.Points(Crc.Points.Count - 1), DClick)

@@ -61,32 +61,32 @@ Partial Public Class Planche
         Entités = "Point" & " " & _
            "Droite" & " " & _
            "Courbe de Bézier" & " " & _
-           "Courbe JaltaRio" & "  " & _
+           "Courbe MiCô" & "  " & _
            "Cercle" & " " & _
            "Cote" & " " & _
            "Texte" & " " & _
            "Zone" & " " & _
            "Symbole"
         Select Case Mode
-            Case "Importer: Projection 3D > 2D" : Entités = "Point" & " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe JaltaRio" & "  " & "Cercle"
+            Case "Importer: Projection 3D > 2D" : Entités = "Point" & " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe MiCô" & "  " & "Cercle"
             ' The line-style, Segmenter, Limiter, Raccorder and Interface SVG lists leave out
             ' Point, Cote, Texte, Zone and Symbole.
-            Case "Trait : Fort" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe JaltaRio" & "  " & "Cercle"
-            Case "Trait : Pointillé" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe JaltaRio" & "  " & "Cercle"
-            Case "Trait : Mixte" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe JaltaRio" & "  " & "Cercle"
-            Case "Trait : Fin" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe JaltaRio" & "  " & "Cercle"
-            Case "Segmenter" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe JaltaRio" & "  " & "Cercle"
-            Case "Limiter" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe JaltaRio" & "  " & "Cercle"
-            Case "Raccorder" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe JaltaRio" & "  " & "Cercle"
-            Case "Copier" : Entités = " " & "Point" & " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe JaltaRio" & "  " & "Cercle"
+            Case "Trait : Fort" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe MiCô" & "  " & "Cercle"
+            Case "Trait : Pointillé" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe MiCô" & "  " & "Cercle"
+            Case "Trait : Mixte" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe MiCô" & "  " & "Cercle"
+            Case "Trait : Fin" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe MiCô" & "  " & "Cercle"
+            Case "Segmenter" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe MiCô" & "  " & "Cercle"
+            Case "Limiter" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe MiCô" & "  " & "Cercle"
+            Case "Raccorder" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe MiCô" & "  " & "Cercle"
+            Case "Copier" : Entités = " " & "Point" & " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe MiCô" & "  " & "Cercle"
             ' Déplacer is the only mode here that adds Zone and Symbole; Cote and Texte are still
             ' left out.
-            Case "Déplacer" : Entités = "Point" & " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe JaltaRio" & " " & "Cercle" & " " & "Zone" & " " & "Symbole"
-            Case "Assembler une figure" : Entités = " " & "Point" & " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe JaltaRio" & "  " & "Cercle"
-            Case "Eclater une figure" : Entités = " " & "Point" & " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe JaltaRio" & "  " & "Cercle"
-            Case "Modifier une figure" : Entités = " " & "Point" & " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe JaltaRio" & "  " & "Cercle"
-            Case "Ajouter/Supprimer" : Entités = " " & "Point" & " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe JaltaRio" & "  " & "Cercle"
-            Case "Interface SVG" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe JaltaRio" & "  " & "Cercle"
+            Case "Déplacer" : Entités = "Point" & " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe MiCô" & " " & "Cercle" & " " & "Zone" & " " & "Symbole"
+            Case "Assembler une figure" : Entités = " " & "Point" & " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe MiCô" & "  " & "Cercle"
+            Case "Eclater une figure" : Entités = " " & "Point" & " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe MiCô" & "  " & "Cercle"
+            Case "Modifier une figure" : Entités = " " & "Point" & " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe MiCô" & "  " & "Cercle"
+            Case "Ajouter/Supprimer" : Entités = " " & "Point" & " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe MiCô" & "  " & "Cercle"
+            Case "Interface SVG" : Entités = " " & "Droite" & " " & "Courbe de Bézier" & " " & "Courbe MiCô" & "  " & "Cercle"
         End Select
         AfficheInfoBulle(Mode & vbCr & "Sélectionner tout type d'élément valide")
 
@@ -110,7 +110,7 @@ Partial Public Class Planche
     End Sub
     Private Sub MnuSélectionnerCourbes_Click(sender As Object, e As EventArgs) Handles MnuSélectionnerCourbes.Click ' Courbes
         Entités = "Courbe de Bézier" & " " & _
-           "Courbe JaltaRio"
+           "Courbe MiCô"
         AfficheInfoBulle(Mode & " " & "(sélectif)" & vbCr & "Sélectionner parmi les courbes")
 
     End Sub

@@ -390,7 +390,7 @@ Partial Public Class Planche
     '
     Private Sub CercleTangent2(ByVal X As Double, ByVal Y As Double,
                             ByVal Z As Double, ByVal H As Double, ByVal V As Double)
-        Dim Entités As String = "Droite Cercle Courbe de Bézier Courbe JaltaRio"
+        Dim Entités As String = "Droite Cercle Courbe de Bézier Courbe MiCô"
         Rep = Repère(Entités, Où, Près, Sauf, Dans)
         Sauf.Add(Rep)
 
@@ -459,13 +459,13 @@ Partial Public Class Planche
         Next
 
         MnuSélectionnerTousTypes.Visible = True
-        ' InStr matches substrings, so "Courbe de Bézier" and "Courbe JaltaRio" both show the
+        ' InStr matches substrings, so "Courbe de Bézier" and "Courbe MiCô" both show the
         ' single curves item.
         If InStr(Entités, "Point") > 0 Then MnuSélectionnerPoints.Visible = True
         If InStr(Entités, "Droite") > 0 Then MnuSélectionnerDroites.Visible = True
         If InStr(Entités, "Cercle") > 0 Then MnuSélectionnerCercles.Visible = True
         If InStr(Entités, "Courbe de Bézier") > 0 Then MnuSélectionnerCourbes.Visible = True
-        If InStr(Entités, "Courbe JaltaRio") > 0 Then MnuSélectionnerCourbes.Visible = True
+        If InStr(Entités, "Courbe MiCô") > 0 Then MnuSélectionnerCourbes.Visible = True
         If InStr(Entités, "Cote") > 0 Then MnuSélectionnerCotes.Visible = True
         If InStr(Entités, "Texte") > 0 Then MnuSélectionnerTextes.Visible = True
         If InStr(Entités, "Zone") > 0 Then MnuSélectionnerZone.Visible = True

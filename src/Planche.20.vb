@@ -438,7 +438,7 @@ Partial Public Class Planche
         'Crée une collection d'éléments géométriques à coller dans un autre projet
         MenuInitialise()
         ' These are the kinds of element that can be picked while in Copier mode.
-        Entités = "Point Droite Cercle Courbe de Bézier Courbe JaltaRio "
+        Entités = "Point Droite Cercle Courbe de Bézier Courbe MiCô "
         Mode = "Copier"
         AfficheInfoBulle("Sélectionner un élément géométrique " & vbCr & _
                         "à copier dans un autre projet")

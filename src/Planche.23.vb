@@ -207,7 +207,7 @@ Partial Public Class Planche
     Private Sub MnuTrait_Select(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuTrait.Select
         MenuInitialise()
         HelpProvider1.SetHelpKeyword(Me, "Trait")
-        Entités = " Droite Courbe de Bézier Courbe JaltaRio  Cercle"
+        Entités = " Droite Courbe de Bézier Courbe MiCô  Cercle"
     End Sub
 
     Private Sub Planche_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing

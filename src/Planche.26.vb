@@ -224,7 +224,7 @@ Partial Public Class Planche
     Private Sub VoirPropriétés()
 
         ' This is the list of entity kinds that may be picked for property editing.
-        Entités = "Point Droite Courbe de Bézier Courbe JaltaRio Cercle Cote Texte Zone Symbole"
+        Entités = "Point Droite Courbe de Bézier Courbe MiCô Cercle Cote Texte Zone Symbole"
         Dim Sélection As String = Entités
         ' Sélection is passed instead of Entités, so Entités keeps the filter list even if Repère
         ' rewrites its argument. The "Rien" test below reads Sélection after the call. Rep is used
@@ -596,7 +596,7 @@ Partial Public Class Planche
         HelpProvider1.SetHelpKeyword(Me, "Sortie interface SVG")
         ' Only lines, circles and curves can be picked for SVG output. Points, texts, dimensions,
         ' zones and symbols are excluded.
-        Entités = "Droite Cercle Courbe de Bézier Courbe JaltaRio "
+        Entités = "Droite Cercle Courbe de Bézier Courbe MiCô "
         Me.ContextMenu = MenuSélectionner
     End Sub
 

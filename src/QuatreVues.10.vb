@@ -187,12 +187,12 @@ Partial Public Class QuatreVues
         Dim Dialogue As EditeurValeur
         Dim u As Double
         Dim t As String
-        t = "Surface JaltaRio Surface Bézier"
+        t = "Surface MiCô Surface Bézier"
 
         Dialogue = New EditeurValeur
 
         Rep = Repère(t, Où, Près, Nothing, Dans)
-        If t = "Surface JaltaRio" Then
+        If t = "Surface MiCô" Then
             Surface1 = Géométrie.Item(Rep)
             Voir(Surface1)
             Dialogue.Text = "0 <= u <= 1"
@@ -239,10 +239,10 @@ Partial Public Class QuatreVues
         Dim v As Double
         Dim t As String
         Dim R As Object
-        t = "Surface JaltaRio Surface Bézier"
+        t = "Surface MiCô Surface Bézier"
 
         Rep = Repère(t, Où, Près, Nothing, Dans)
-        If t = "Surface JaltaRio" Then
+        If t = "Surface MiCô" Then
             Surface1 = Géométrie.Item(Rep)
             Voir(Surface1)
             Dialogue.Text = "0 <= v <= 1"
@@ -296,7 +296,7 @@ Partial Public Class QuatreVues
     End Sub
     Private Sub SurfaceDalrator()
         Dim t As String
-        t = "Courbe JaltaRio Courbe de Bézier Droite Cercle"
+        t = "Courbe MiCô Courbe de Bézier Droite Cercle"
 
         Rep = Repère(t, Où, Près, Nothing, Dans)
 

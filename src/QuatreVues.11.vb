@@ -14,7 +14,7 @@ Partial Public Class QuatreVues
         Dim C As Cercle, P As Cercle, X1 As Coordonnées
         Dim V2 As Vecteur, V3 As Vecteur
         Dim V, V1 As Vecteur, N As Integer, PtA, PtB As Point3D
-        Dim Choix As String = "Droite Cercle Courbe JaltaRio Courbe de Bézier"
+        Dim Choix As String = "Droite Cercle Courbe MiCô Courbe de Bézier"
         Rep = Repère(Choix, Où, Près, Nothing, Dans)
         ' "Rien" after the pick means nothing was chosen, so the command ends before the dialog
         ' opens.
@@ -134,7 +134,7 @@ Partial Public Class QuatreVues
                 PetitPoucet()
                 Me.Refresh()
                 Cercle1 = New Cercle(0, 2 * Math.PI)
-            Case "Courbe JaltaRio"
+            Case "Courbe MiCô"
                 CourbeLT1 = Géométrie(Rep)
                 V1 = New Vecteur(CourbeLT1.Tangentes0(1).X, CourbeLT1.Tangentes0(1).Y, CourbeLT1.Tangentes0(1).Z)
                 V1.Longueur = 1

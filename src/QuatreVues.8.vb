@@ -18,7 +18,7 @@ Partial Public Class QuatreVues
         Dim Co As CourbeLT
 
         If Not Plan1.Visible Then Choix &= "Plan "
-        If Not Surface1.Visible Then Choix &= "Surface JaltaRio"
+        If Not Surface1.Visible Then Choix &= "Surface MiCô"
         If Not SurfaceBézier1.Visible Then Choix &= "Surface Bézier"
 
         ' Repère takes Choix as the list of kinds that may be picked and changes it to the kind
@@ -30,7 +30,7 @@ Partial Public Class QuatreVues
                 Plan1 = Géométrie.Item(Rep)
                 Plan1.Visible = True
                 Call Voir(Plan1)
-            Case "Surface JaltaRio"
+            Case "Surface MiCô"
                 Surface1 = Géométrie(Rep)
                 Surface1.Visible = True
                 Call Voir(Surface1)
@@ -99,12 +99,12 @@ Partial Public Class QuatreVues
     ' Définit un point 3D repéré à la position du curseur de souris, totalement repéré (comme p. ex. l'élément 2 de l'élément 1)
     Private Sub PointSurSurface()
 
-        Dim Choix As String = "Surface JaltaRio Surface Bézier"
+        Dim Choix As String = "Surface MiCô Surface Bézier"
 
         Rep = Repère(Choix, Où, Près, Nothing, Dans)
 
         ' The new point sits at Où, the spot Repère found on the surface. Other kinds add nothing.
-        If Choix = "Surface Bézier" Or Choix = "Surface JaltaRio" Then
+        If Choix = "Surface Bézier" Or Choix = "Surface MiCô" Then
             Point1 = New Point3D(Où)
             Géométrie.Add(Point1)
             Call PetitPoucet()
@@ -121,7 +121,7 @@ Partial Public Class QuatreVues
         Dim Choix As String
         Dim u, v As Double
 
-        Choix = "Droite Cercle Courbe JaltaRio Courbe de Bézier Surface JaltaRio Surface Bézier"
+        Choix = "Droite Cercle Courbe MiCô Courbe de Bézier Surface MiCô Surface Bézier"
 
         Rep = Repère(Choix, Où, Près, Nothing, Dans)
         ' "Rien" means Repère found no element near the cursor.
@@ -190,7 +190,7 @@ Partial Public Class QuatreVues
                         Me.Refresh()
                         Exit Sub
                     End If
-                Case "Courbe JaltaRio"
+                Case "Courbe MiCô"
                     CourbeLT1 = Géométrie.Item(Rep)
                     Dvr.Text = "Paramètre U"
                     ' The editor opens with the parameter of the picked spot on the curve.
@@ -220,7 +220,7 @@ Partial Public Class QuatreVues
                         Me.Refresh()
                         Exit Sub
                     End If
-                Case "Surface JaltaRio"
+                Case "Surface MiCô"
                     Dim UV As Collection
                     Surface1 = Géométrie.Item(Rep)
                     ' UVPoint returns the parameters of the picked spot. Item 1 is U and item 2 is
@@ -297,7 +297,7 @@ Partial Public Class QuatreVues
 
         If Not Droite1.Visible And Not Cercle1.Visible And Not CourbeLT1.Visible And _
             Not Bézier1.Visible And Not Surface1.Visible And Not SurfaceBézier1.Visible _
-            And Not Plan1.Visible Then Choix &= "Droite Cercle Courbe JaltaRio Courbe de Bézier Surface JaltaRio Surface Bézier Plan"
+            And Not Plan1.Visible Then Choix &= "Droite Cercle Courbe MiCô Courbe de Bézier Surface MiCô Surface Bézier Plan"
 
         Rep = Repère(Choix, Où, Près, Nothing, Dans)
 
@@ -314,7 +314,7 @@ Partial Public Class QuatreVues
                 Cercle1 = Géométrie.Item(Rep)
                 Cercle1.Visible = True
                 Call Voir(Cercle1)
-            Case "Courbe JaltaRio"
+            Case "Courbe MiCô"
                 CourbeLT1 = Géométrie.Item(Rep)
                 CourbeLT1.Visible = True
                 Call Voir(CourbeLT1)
@@ -322,7 +322,7 @@ Partial Public Class QuatreVues
                 Bézier1 = Géométrie.Item(Rep)
                 Bézier1.Visible = True
                 Call Voir(Bézier1)
-            Case "Surface JaltaRio"
+            Case "Surface MiCô"
                 Surface1 = Géométrie.Item(Rep)
                 Surface1.Visible = True
                 Call Voir(Surface1)
