@@ -94,7 +94,7 @@ Partial Module ModuleGéométrie
             Z = Vz
         End Sub
     End Structure
-    Partial Public Structure Plan
+    <Serializable()> Partial Public Structure Plan
         Public Matrice(,) As Double                       'matrice(3,3)
         Public Décalage As Vecteur                         'décalage
         Public Couleur As Color

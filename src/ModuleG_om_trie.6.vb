@@ -670,7 +670,7 @@ Partial Module ModuleGéométrie
       End Property
    End Structure    ' Bézier    Bezier    Bézier    Bézier
 
-   Partial Public Structure SurfaceBézier
+   <Serializable()> Partial Public Structure SurfaceBézier
       Public CouleurRéseaux As Color
       Public StyleContours() As Single
       Public StyleIsos() As Single

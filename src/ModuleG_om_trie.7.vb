@@ -3,7 +3,7 @@ Option Explicit On
 
 Partial Module ModuleGéométrie
 
-    Partial Public Structure Surface
+    <Serializable()> Partial Public Structure Surface
 #Region "Propriétés"
 #End Region
 

@@ -16,16 +16,18 @@ bash tests/printer.sh
 
 dotnet build tests/Vallevo.Tests.vbproj -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
 
-Xvfb :97 -screen 0 1400x900x24 -nolisten tcp >/dev/null 2>&1 &
+disp=${VALLEVO_DISPLAY:-97}
+log=$(mktemp)
+Xvfb :$disp -screen 0 1400x900x24 -nolisten tcp >/dev/null 2>&1 &
 xvfb=$!
 sleep 2
 runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48)/xunit.console.exe
 cd tests/bin/Debug/net48
-DISPLAY=:97 LANG=fr_FR.UTF-8 MONO_IOMAP=all timeout 1800 mono "$runner" Vallevo.Tests.dll -noshadow -noappdomain -nologo 2>&1 | tee /tmp/vallevo-tests.log | grep -v '^  at \|^$'
+DISPLAY=:$disp LANG=fr_FR.UTF-8 MONO_IOMAP=all timeout 1800 mono "$runner" Vallevo.Tests.dll -noshadow -noappdomain -nologo 2>&1 | tee $log | grep -v '^  at \|^$'
 cd "$root"
 kill $xvfb 2>/dev/null
 
-line=$(grep -E 'Total: [0-9]+' /tmp/vallevo-tests.log | tail -1)
+line=$(grep -E 'Total: [0-9]+' $log | tail -1)
 total=$(echo "$line" | grep -oP 'Total: \K\d+')
 errors=$(echo "$line" | grep -oP 'Errors: \K\d+')
 failed=$(echo "$line" | grep -oP 'Failed: \K\d+')
