@@ -15,8 +15,7 @@ Public Class FeuilleDidactique
     Private FermetureParBouton As Boolean = False
 
     Private Sub Précédent_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Précédent.Click
-        ' Stops at the first step, so a later Suivant moves on at once.
-        If NroDidact > 1 Then NroDidact -= 1
+        NroDidact -= 1
         FermetureParBouton = True
         Me.Close()
     End Sub
