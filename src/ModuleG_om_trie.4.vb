@@ -49,12 +49,13 @@ Partial Module ModuleGéométrie
         ' puts the candidates on the centre axis, where the radius checks below reject them unless
         ' the circles touch.
         If h < 0 Then h = 0 ' Modif
+        ' a is still the centre distance, the length of V, so Vp has length h and is V turned a
+        ' quarter turn in the XY plane.
+        Vp.X = -h * V.Y / a : Vp.Y = h * V.X / a               ' "v" est devenu "Vp" (perpendiculaire)
         ' With the example above, a becomes sqrt(9 - 5.76) = 1.8, measured from C1.Centre along
         ' the axis joining the centres.
         a = Math.Sqrt(C1.Rayon ^ 2 - h ^ 2)    ' "a" est la longueur du segment entre un point d'intersection et le point sur l'axe des 2 centres situé à "h" de "C1.Centre"
         V.Longueur = a
-        ' V now has length a, so Vp has length h and is V turned a quarter turn in the XY plane.
-        Vp.X = -h * V.Y / a : Vp.Y = h * V.X / a               ' "v" est devenu "Vp" (perpendiculaire)
         ' The foot of the height can lie on either side of C1.Centre, because the square root
         ' above drops the sign of a. So four candidates are built, and only those lying on both
         ' circles are kept.
@@ -320,6 +321,8 @@ fin:
         Dim R As DialogResult = DialogResult.Cancel
         Dim Longeur1 As New EditeurLongueur
         Dim Drt0 As Droite
+        ' Drt is re-based on its drawn part, so Drt.Longueur below runs from Origine to Extrémité.
+        Drt = New Droite(0, 1) With {.Pt0 = Drt.Origine.Coor, .Pt1 = Drt.Extrémité.Coor}
         ' On fait en sorte que l'entrée soit sur le sens de la droite vers "Coor"
         Longeur1.Aide("Point pointage (3D)")
         ' The typed length is measured from whichever end of Drt is nearer to Coor. Cancel

@@ -514,7 +514,7 @@ Partial Module ModuleGéométrie
             End If
 
             i = i + J
-        Loop Until i + J >= Nuage.Count
+        Loop Until i >= Nuage.Count
         PReduit.Add(Nuage(Nuage.Count))                      'prendre le dernier point
         NRot.Add(Orientation(Orientation.Count))
         ' The ByRef Orientation is replaced with the orientations of the kept points only, in the

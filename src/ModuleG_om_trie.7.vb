@@ -313,6 +313,9 @@ fin:
             ' logarithmically more points.
             Np = 2 * Math.Log(Rayon * 10)
             dA = Pi / Np
+            ' An arc shorter than two steps gets two intervals, so it is drawn and its Intervalles
+            ' is at least 1, which Surface.Valider needs.
+            If Math.Abs(Alpha1 - Alpha0) < 2 * dA Then dA = Math.Abs(Alpha1 - Alpha0) / 2
             ' Shrinks the step so the span holds a whole number of intervals. Int rounds toward
             ' minus infinity, so a reversed span gets one interval more when the quotient is not
             ' whole: −2.5 gives −3 intervals, while +2.5 gives 2. The quotient's sign cancels out,
@@ -542,8 +545,8 @@ fin:
                 ' Only two points are stored, not a full sampling, so Intervalles on the result
                 ' reads 0.
                 MontageRapide.Points = New Collection
-                MontageRapide.Points.Add(MontageRapide.PointAlpha(Alpha0))
-                MontageRapide.Points.Add(MontageRapide.PointAlpha(Alpha0 + Math.PI / 2))
+                MontageRapide.Points.Add(MontageRapide.PointAlpha(MontageRapide.Alpha0))
+                MontageRapide.Points.Add(MontageRapide.PointAlpha(MontageRapide.Alpha0 + Math.PI / 2))
                 Exit Property
             End Get
         End Property
