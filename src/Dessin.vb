@@ -196,6 +196,7 @@ Partial Public Class Dessin
         V = (V0 - (e.Y + dV)) / RapportGlobal
         ModuleGlobal.LigneClick = e.Y
         ModuleGlobal.ColonneClick = e.X
+        ModuleGéométrie.EchClick = EchDessin
 
         If Me.CadrillageActif = True Then
             ' Snaps to the nearest grid node. With a spacing of 5, 12.6 becomes 15. Math.Round
@@ -234,6 +235,8 @@ Partial Public Class Dessin
         Else
             Bouger = False
         End If
+        ' A modal dialog opened by the click leaves the focus elsewhere under Mono.
+        PictureBox1.Focus()
 
     End Sub
 

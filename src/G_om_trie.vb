@@ -6,6 +6,10 @@ Partial Module ModuleGéométrie
 
     Public IdEdit As Integer
     Public TypEdit As Short
+    ''' <summary>
+    ''' The scale of the drawing last clicked: symbols are sized in paper millimetres.
+    ''' </summary>
+    Public EchClick As Double = 1
 
     Public Function Repère(ByRef Quoi As String, ByRef Où As Coordonnées, ByVal Près As Double, Optional ByVal Sauf As Collection = Nothing, Optional ByVal Dans As Collection = Nothing) As Integer
         ' Renvoie l'index de la géométrie sélectionnée par un clique de souris.
@@ -226,7 +230,7 @@ Partial Module ModuleGéométrie
                     Case "Vallevo.ModuleGéométrie+Symbole"
                         If InStr(Quoi, "Symbole") > 0 Then
                             Dim Símb As Symbole = Géométrie(Dans(i))
-                            Dim Pos As New Coordonnées(Pclick.X - Símb.Position.X, Pclick.Y - Símb.Position.Y, Pclick.Z - Símb.Position.Z)
+                            Dim Pos As New Coordonnées((Pclick.X - Símb.Position.X) * EchClick, (Pclick.Y - Símb.Position.Y) * EchClick, Pclick.Z - Símb.Position.Z)
                             ' Rotates the offset by -Orientation into the symbol's own axes.
                             ' Example: with Orientation = π/2, the offset (0, 1) becomes (1, 0). Z
                             ' is not part of the bounds test.

@@ -93,6 +93,7 @@ Partial Public Class Planche
     Private Sub MnuPlanche3D_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuPlanche3D.Click
         'Activation MODE
         Mode = "Importer: Projection 3D > 2D"
+        Entités = "Point Droite Courbe de Bézier Courbe MiCô  Cercle"
         Me.ContextMenu = Me.MenuSélectionner
         'Changement du point de vue : restitution du dessin 3D
         Voir3D = True
@@ -116,7 +117,7 @@ Partial Public Class Planche
         MenuInitialise()
 
         'Action déplacement: sélection des entités 2D (le déplacement 3D est interdit)
-        Entités = "Point Droite Courbe de Bézier Courbe MiCô  Cercle Cote Texte Zone Symbole"
+        Entités = "Point Droite Courbe de Bézier Courbe MiCô Cercle Zone Symbole"
 
         ' Mode becomes "Déplacer" only when at least one displacement exists.
         If Déplacements.Count > 0 Then

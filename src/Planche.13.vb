@@ -279,8 +279,8 @@ Partial Public Class Planche
     Private Sub CercleConcentrique(ByVal X As Double, ByVal Y As Double, ByVal Z As Double,
                                    ByVal H As Double, ByVal V As Double)
         Dim Entités As String = ""
-        ' A circle is searched for only while Droite1 is hidden.
-        If Droite1.Visible = False Then Entités = "Cercle"
+        ' A circle is searched for only while none is picked yet.
+        If Cercle1.Visible = False Then Entités = "Cercle"
 
         Rep = Repère(Entités, Où, Près, Nothing, Dans)
         'Les points ------->
@@ -441,7 +441,11 @@ Partial Public Class Planche
             Dim CercleTg As New ModuleGéométrie.Cercle(0, 2 * Math.PI)
             CercleTg.Vecteur = New ModuleGéométrie.Vecteur(CentrePara.X, CentrePara.Y, CentrePara.Z)
             CercleTg.Rayon = Rayon1
-            CercleTg.Matrice = Dessin1.Matrice
+            For i As Integer = 0 To 2
+                For j As Integer = 0 To 2
+                    CercleTg.Matrice(i, j) = Dessin1.Matrice(j, i)
+                Next
+            Next
             CercleTg.Couleur = CouleurParDéfaut
             CercleTg.Visible = True
             CercleTg.Valider(36)

@@ -235,10 +235,10 @@ Partial Public Class Planche
                     LienPr.Add(Elément)
                 Next
                 ' Calcul du sens de l'axe
-                Dim Axe = CType(LienPr(3), Droite)
-                Axe = CType(Démonter(Axe, Dessin1.Matrice, New Vecteur), Droite)
-                Axe = CType(Monter(Axe, Transformation.Matrice, Transformation.Vecteur), Droite)
-                Axe = CType(Monter(Axe, Dessin1.Matrice, New Vecteur), Droite)
+                Dim Axe = LienPr(3)
+                Axe = Démonter(Axe, Dessin1.Matrice, New Vecteur)
+                Axe = Monter(Axe, Transformation.Matrice, Transformation.Vecteur)
+                Axe = Monter(Axe, Dessin1.Matrice, New Vecteur)
                 LienPr.Remove(3)
                 LienPr.Add(Axe, , 3)
                 'Calcul de la position du vecteur
@@ -255,10 +255,10 @@ Partial Public Class Planche
                 For Each Elément In Symbl.LienRéférent
                     LienRf.Add(Elément)
                 Next
-                Dim Axe = CType(LienRf(3), Droite)
-                Axe = CType(Démonter(Axe, Dessin1.Matrice, New Vecteur), Droite)
-                Axe = CType(Monter(Axe, Transformation.Matrice, Transformation.Vecteur), Droite)
-                Axe = CType(Monter(Axe, Dessin1.Matrice, New Vecteur), Droite)
+                Dim Axe = LienRf(3)
+                Axe = Démonter(Axe, Dessin1.Matrice, New Vecteur)
+                Axe = Monter(Axe, Transformation.Matrice, Transformation.Vecteur)
+                Axe = Monter(Axe, Dessin1.Matrice, New Vecteur)
                 LienRf.Remove(3)
                 LienRf.Add(Axe, , 3)
                 Coord1 = CType(LienRf(4), Coordonnées)

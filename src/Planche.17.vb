@@ -341,10 +341,8 @@ Partial Public Class Planche
             End If
             Droite1 = Démonter(Droite1, Dessin1.Matrice, Nothing)
             Droite1.Visible = True
-            ' Remove then Add puts the line at the end of Géométrie, so Iédit no longer indexes it
-            ' afterwards.
             Géométrie.Remove(Iédit)
-            Géométrie.Add(Droite1)
+            Géométrie.Add(Droite1, , Iédit)
             PetitPoucet()
             Voir(Droite1)
             PosHV.Dispose()

@@ -154,26 +154,26 @@ Partial Public Class Planche
                 PCS.Y = PSC.Y - PCS.Y / 3
                 PCS.Z = PSC.Z - PCS.Z / 3
                 PPC = Déplace(PPC, Dessin1.Matrice, Nothing)
-                PPC.X = Dessin1.CentrageH + PPC.X
+                PPC.X = Dessin1.CentrageH + PPC.X * Dessin1.EchDessin
                 ' The vertical axis is flipped around CentrageV, so y grows downward as SVG
                 ' expects.
-                PPC.Y = Dessin1.CentrageV - PPC.Y
+                PPC.Y = Dessin1.CentrageV - PPC.Y * Dessin1.EchDessin
                 ' Each segment adds start, control 1 and control 2. The final end point is added
                 ' once after the loops, which gives 3n+1 points for "M p0 C c1 c2 p1 …".
                 OpenContour.Add(PPC)
                 PCT = Déplace(PCT, Dessin1.Matrice, Nothing)
-                PCT.X = Dessin1.CentrageH + PCT.X
-                PCT.Y = Dessin1.CentrageV - PCT.Y
+                PCT.X = Dessin1.CentrageH + PCT.X * Dessin1.EchDessin
+                PCT.Y = Dessin1.CentrageV - PCT.Y * Dessin1.EchDessin
                 OpenContour.Add(PCT)
                 PCS = Déplace(PCS, Dessin1.Matrice, Nothing)
-                PCS.X = Dessin1.CentrageH + PCS.X
-                PCS.Y = Dessin1.CentrageV - PCS.Y
+                PCS.X = Dessin1.CentrageH + PCS.X * Dessin1.EchDessin
+                PCS.Y = Dessin1.CentrageV - PCS.Y * Dessin1.EchDessin
                 OpenContour.Add(PCS)
             Next
         Next
         PSC = Déplace(PSC, Dessin1.Matrice, Nothing)
-        PSC.X = Dessin1.CentrageH + PSC.X
-        PSC.Y = Dessin1.CentrageV - PSC.Y
+        PSC.X = Dessin1.CentrageH + PSC.X * Dessin1.EchDessin
+        PSC.Y = Dessin1.CentrageV - PSC.Y * Dessin1.EchDessin
         OpenContour.Add(PSC)
     End Sub
 
@@ -182,16 +182,16 @@ Partial Public Class Planche
         Dim X, Y As Double
         Dim ObjCnt As Integer = 1
         Msg = Msg + "<?xml version=" + Chr(34) + "1.0" + Chr(34) + " encoding=" + Chr(34) + "UTF-8" + Chr(34) + "?>"
-        Msg = Msg + "<!DOCTYPE svg PUBLIC " + Chr(34) + "-//W3C//DTD SVG 1.1//EN" + Chr(34) + " " + Chr(34) + "http: //www.w3.org/Graphics/SVG/1.1/DTD/svg11.dtd" + Chr(34) + ">"
+        Msg = Msg + "<!DOCTYPE svg PUBLIC " + Chr(34) + "-//W3C//DTD SVG 1.1//EN" + Chr(34) + " " + Chr(34) + "http://www.w3.org/Graphics/SVG/1.1/DTD/svg11.dtd" + Chr(34) + ">"
         Msg = Msg + "<svg version=" + Chr(34) + "1.2" + Chr(34) + " width=" + Chr(34)
-        Msg = Msg & Dessin1.LargeurPapier & "mm" & Chr(34) & " height=" & Chr(34)
-        Msg = Msg & Dessin1.HauteurPapier & "mm" & Chr(34) & " viewBox=" & Chr(34)
+        Msg = Msg & Str(Dessin1.LargeurPapier).Trim & "mm" & Chr(34) & " height=" & Chr(34)
+        Msg = Msg & Str(Dessin1.HauteurPapier).Trim & "mm" & Chr(34) & " viewBox=" & Chr(34)
         ' The viewBox is the paper size times 100, so one user unit is 0.01 mm. A 210 mm width
         ' gives 21000.
-        Msg = Msg & "0 0 " & Dessin1.LargeurPapier * 100 & " " & Dessin1.HauteurPapier * 100 & Chr(34)
-        Msg = Msg + " preserveAspectRatio = " + Chr(34) + "xMidYMid" + Chr(34) + " fill-rule=" + Chr(34) + "evenodd" + Chr(34) + " stroke-width=" + Chr(34) + "28.222" + Chr(34) + " stroke-linejoin=" + Chr(34) + "round" + Chr(34) + " xmlns=" + Chr(34) + "http://www.w3.org/2000/svg" + Chr(34) + " xmlns:ooo=" + Chr(34) + "http://xml.openoffice.org/svg/export" + Chr(34) + " xmlns:xlink=" + Chr(34) + "http://www.w3.org/1999/xlink" + Chr(34) + " xmlns:presentation=" + Chr(34) + "http://sun.com/xmlns/staroffice/presentation" + Chr(34) + " xmlns:smil=" + Chr(34) + "http://www.w3.org/2001/SMIL20/" + Chr(34) + " xmlns:anim=" + Chr(34) + "urn:oasis:names:tc:opendocument:xmlns:animation:1.0" + Chr(34) + " xml:Space=" + Chr(34) + "preserve" + Chr(34) + " >"
+        Msg = Msg & "0 0 " & Str(Dessin1.LargeurPapier * 100).Trim & " " & Str(Dessin1.HauteurPapier * 100).Trim & Chr(34)
+        Msg = Msg + " preserveAspectRatio = " + Chr(34) + "xMidYMid" + Chr(34) + " fill-rule=" + Chr(34) + "evenodd" + Chr(34) + " stroke-width=" + Chr(34) + "28.222" + Chr(34) + " stroke-linejoin=" + Chr(34) + "round" + Chr(34) + " xmlns=" + Chr(34) + "http://www.w3.org/2000/svg" + Chr(34) + " xmlns:ooo=" + Chr(34) + "http://xml.openoffice.org/svg/export" + Chr(34) + " xmlns:xlink=" + Chr(34) + "http://www.w3.org/1999/xlink" + Chr(34) + " xmlns:presentation=" + Chr(34) + "http://sun.com/xmlns/staroffice/presentation" + Chr(34) + " xmlns:smil=" + Chr(34) + "http://www.w3.org/2001/SMIL20/" + Chr(34) + " xmlns:anim=" + Chr(34) + "urn:oasis:names:tc:opendocument:xmlns:animation:1.0" + Chr(34) + " xml:space=" + Chr(34) + "preserve" + Chr(34) + " >"
         Msg = Msg + "<g class=" + Chr(34) + "SlideGroup" + Chr(34) + "><g>"                                         'Open groups 1 et 2
-        Msg = Msg + "<g id=" + Chr(34) + "id1" + Chr(34) + " class=" + Chr(34) + "Slide" + Chr(34) + " clip-path=" + Chr(34) + "url(#presentation_clip_path)" + Chr(34) + ">" 'open groupe 3
+        Msg = Msg + "<g id=" + Chr(34) + "id1" + Chr(34) + " class=" + Chr(34) + "Slide" + Chr(34) + ">" 'open groupe 3
 
         Msg = Msg + "<g class=" + Chr(34) + "Page" + Chr(34) + ">"
         Do

@@ -21,6 +21,14 @@ Partial Public Class Planche
         Dessin1.Refresh()
     End Sub
 
+    ''' <summary>
+    ''' Under Mono the form's own Refresh does not repaint the picture box inside Dessin1.
+    ''' </summary>
+    Public Overrides Sub Refresh()
+        MyBase.Refresh()
+        Dessin1.Refresh()
+    End Sub
+
     Private Sub Dessin1_Cliqué(ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByVal H As Double, ByVal V As Double) Handles Dessin1.Cliqué
         ' The trial state is matched by exact string. After the dialog, the click is still handled
         ' below whatever the outcome.

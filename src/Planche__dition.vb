@@ -296,7 +296,7 @@ Partial Public Class Planche
                 Exit Sub
             Else
                 CouleurParDéfaut = ColorDialog1.Color
-                If 255 - Texte1.Couleur.R + (255 - Texte1.Couleur.G) + (255 - Texte1.Couleur.B) < 256 Then MsgBox("Cette couleur claire n'est pas très adaptée pour un dessin sur fond blanc", MsgBoxStyle.Information, "ATTENTION")
+                If 255 - ColorDialog1.Color.R + (255 - ColorDialog1.Color.G) + (255 - ColorDialog1.Color.B) < 256 Then MsgBox("Cette couleur claire n'est pas très adaptée pour un dessin sur fond blanc", MsgBoxStyle.Information, "ATTENTION")
             End If
         End If
 
