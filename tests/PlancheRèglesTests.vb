@@ -1,0 +1,121 @@
+Imports System.IO
+
+''' <summary>
+''' The rules the sheet's jobs rest on: SVG positions at a drawing scale, concentric and tangent
+''' circles, where an edited line goes back, symbols linked to a circle, symbol picking at scale.
+''' </summary>
+<Collection("Programme")>
+Public Class PlancheRèglesTests
+
+    <Fact>
+    Public Sub LeSVGPlaceLesTracésSelonLEchelleDuDessinEtSonEnTêteEstDuXMLStrict()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Dialogue(Sub() P.MnuPlancheEchelle.PerformClick(), Sub(f) CType(f, EditeurEchelle).Echelle = 0.5)
+        Assert.Equal(0.5, P.Dessin1.EchDessin)
+        Droite(P, 0, 0, 100, 0)
+        Menu(P.MnuImprimer, P.MnuSortieSVG)
+        Clic(P, 50, 0)
+        Dim Fichier As String = Path.Combine(Path.GetTempPath(), "planche-echelle.svg")
+        Sur(Sub() Privé(P, "InterfaceSVG", Fichier))
+        Dim Svg = XDocument.Parse(File.ReadAllText(Fichier), LoadOptions.None)
+        Dim Tracé As String = Svg.Descendants.First(Function(x) x.Name.LocalName = "path").Attribute("d").Value
+        Dim Nombres = Tracé.Replace("M", "").Replace("C", "").Split({" "c, ","c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(t) CDbl(Val(t))).ToArray
+        Dim D As Dessin = P.Dessin1
+        Dim A As Coordonnées = SurPlanche(P, CType(Géométrie(1), Droite).Pt0)
+        Dim B As Coordonnées = SurPlanche(P, CType(Géométrie(1), Droite).Pt1)
+        ' The line's ends in hundredths of paper millimetres: centre + H × scale, centre − V × scale.
+        Assert.Equal(Int((D.CentrageH + A.X * 0.5) * 100), Nombres(0))
+        Assert.Equal(Int((D.CentrageV - A.Y * 0.5) * 100), Nombres(1))
+        Assert.Equal(Int((D.CentrageH + B.X * 0.5) * 100), Nombres(Nombres.Length - 2))
+        Assert.Equal("http://www.w3.org/Graphics/SVG/1.1/DTD/svg11.dtd", Svg.DocumentType.SystemId)
+        Assert.Equal("preserve", Svg.Root.Attribute(XNamespace.Xml + "space").Value)
+        Assert.Empty(Svg.Descendants.Where(Function(x) x.Attribute("clip-path") IsNot Nothing))
+        Assert.Equal(D.LargeurPapier.ToString(Globalization.CultureInfo.InvariantCulture) & "mm", Svg.Root.Attribute("width").Value)
+    End Sub
+
+    <Fact>
+    Public Sub LeCercleConcentriquePasseParLePointMêmeSurUnAutreCercle()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Cercle(P, 0, 0, 10)
+        Cercle(P, 0, 0, 30)
+        Menu(P.MenuCercle, P.MnuCercleConcentrique)
+        Clic(P, 10, 0)
+        Clic(P, 0, 30, Sub(f) Proche(20, CType(f, EditeurLongueur).Nombre))
+        Assert.Equal(3, Géométrie.Count)
+        Proche(30, CType(Géométrie(3), Cercle).Rayon)
+    End Sub
+
+    <Fact>
+    Public Sub LeCercleTangentEstDansLePlanDeLaPlanche()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        ' A quarter turn of the sheet (Planche > Rotation, default angle) makes its matrix
+        ' differ from its transpose in the plane they map.
+        Dialogue(Sub() P.MPlancheRotation.PerformClick(), Nothing)
+        Droite(P, -50, 0, 50, 0)
+        Droite(P, 0, -50, 0, 50)
+        Menu(P.MenuCercle, P.MnuCercleTangent)
+        Clic(P, 20, 0)
+        Clic(P, 0, 20, Sub(f) CType(f, EditeurLongueur).Nombre = 10)
+        Dim C As Cercle = Géométrie(3)
+        For Each Pt As Coordonnées In C.Points
+            Dim HV As Coordonnées = SurPlanche(P, Pt)
+            Assert.Equal(P.Dessin1.Profondeur, HV.Z, 6)
+            Proche(10, Math.Sqrt((HV.X - 10) ^ 2 + (HV.Y - 10) ^ 2))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub UneDroiteModifiéeAuxValeursResteÀSaPlaceEtEntréeNEnlèveRienDAutre()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Droite(P, 0, 0, 100, 0)
+        Droite(P, 0, 50, 100, 50)
+        Menu(P.MnuModifier, P.MnuModifierEditer)
+        Clic(P, 50, 0)
+        Touche(P, Keys.ShiftKey Or Keys.Shift)
+        Clic(P, 10, 0, Sub(f) CType(f, EditeurHV).PositionHorizontale = -20)
+        Touche(P, Keys.Enter)
+        Assert.Equal(2, Géométrie.Count)
+        Assert.Equal(-20, SurPlanche(P, CType(Géométrie(1), Droite).Pt0).X, 6)
+        Proche(50, SurPlanche(P, CType(Géométrie(2), Droite).Pt0).Y)
+    End Sub
+
+    <Fact>
+    Public Sub UnSymboleLiéÀUnCercleSeDéplaceAvecSonLien()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Cercle(P, 0, 0, 20)
+        Dialogue(Sub() Bouton(P, P.BoutonSymbole),
+                 Sub(f) Privé(CType(f, CatalogueSymbole).Panneau.Controls(0), "PictureBox1_MouseDown", Nothing, Nothing))
+        Clic(P, 60, 40)
+        Clic(P, 20, 0)
+        Touche(P, Keys.Enter)
+        Assert.IsType(Of Symbole)(Géométrie(2))
+        Menu(P.MnuDéplacement, P.MnuDéplacementTranslation)
+        Clic(P, 100, 100)
+        Clic(P, 110, 100, Sub(f) CType(f, EditeurHV).PositionHorizontale = 10)
+        Clic(P, 60, 40)
+        Dim S As Symbole = Géométrie(Géométrie.Count)
+        Proche(70, S.Position.X)
+        Dim Lien As Cercle = S.LienRéférent(3)
+        Proche(10, SurPlanche(P, Lien.Centre.Coor).X)
+    End Sub
+
+    <Fact>
+    Public Sub UnSymboleSeRepèreÀUneEchelleAutreQueUn()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Dialogue(Sub() P.MnuPlancheEchelle.PerformClick(), Sub(f) CType(f, EditeurEchelle).Echelle = 0.1)
+        Dialogue(Sub() Bouton(P, P.BoutonSymbole),
+                 Sub(f) Privé(CType(f, CatalogueSymbole).Panneau.Controls(0), "PictureBox1_MouseDown", Nothing, Nothing))
+        Clic(P, 300, 300)
+        Touche(P, Keys.Enter)
+        ' The symbol spans ±4 mm on paper, ±40 at 1/10: a click 30 away still picks it.
+        Menu(P.MnuAffichage, P.MnuAffichageEffacer)
+        Clic(P, 330, 300)
+        Assert.False(CType(Géométrie(1), Symbole).Visible)
+    End Sub
+End Class
