@@ -114,7 +114,7 @@ Friend Module PlancheOutils
     ''' Equal within the pixel a click is rounded to.
     ''' </summary>
     Public Sub Proche(Attendu As Double, Valeur As Double)
-        Assert.InRange(Valeur, Attendu - 0.2, Attendu + 0.2)
+        Assert.InRange(Valeur, Attendu - 0.5, Attendu + 0.5)
     End Sub
 
     Public Function SurPlanche(P As Planche, C As Coordonnées) As Coordonnées

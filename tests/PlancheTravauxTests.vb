@@ -1,0 +1,119 @@
+''' <summary>
+''' The sheet's jobs, each run once from its button or menu on a drawing made for it.
+''' </summary>
+<Collection("Programme")>
+Public Class PlancheTravauxTests
+
+    <Fact>
+    Public Sub LesOutilsPointDroiteCercleEtCourbeAjoutentLeurElément()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Bouton(P, P.BoutonPoint)
+        Clic(P, -80, 60)
+        Droite(P, 0, 0, 100, 0)
+        Cercle(P, 0, 50, 20)
+        Bouton(P, P.BoutonCourbe)
+        Clic(P, -60, -20)
+        Clic(P, -30, -40)
+        Clic(P, 0, -20)
+        Touche(P, Keys.Enter)
+        Assert.Equal({"Point3D", "Droite", "Cercle", "CourbeLT"}, Géométrie.Cast(Of Object).Select(Function(o) o.GetType.Name))
+    End Sub
+
+    <Fact>
+    Public Sub ChaqueGenreDeCoteEstTracéEtPrisSelonSonIdCote()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Droite(P, 0, 0, 60, 30)
+        Bouton(P, P.BoutonPoint)
+        Clic(P, 0, 80)
+        For Each Genre As MenuItem In {P.MnuCoteOblique, P.MnuCoteHorizontale, P.MnuCoteVerticale}
+            Bouton(P, P.BoutonCote)
+            Clic(P, 0, 0)
+            Clic(P, 60, 30)
+            Sur(Sub() Genre.PerformClick())
+            Clic(P, 40, -30)
+            Touche(P, Keys.Enter)
+        Next
+        Bouton(P, P.BoutonCote)
+        Clic(P, 0, 80)
+        Clic(P, 30, 15)
+        Clic(P, -40, 40)
+        Touche(P, Keys.Enter)
+        Dim Cotes = Géométrie.Cast(Of Object).OfType(Of Cote).ToList
+        Assert.Equal({CByte(IdCote.absolue), CByte(IdCote.Abscisse), CByte(IdCote.ordonnée), CByte(IdCote.Rayon)}, Cotes.Select(Function(c) CByte(c.Type)))
+        Proche(Math.Sqrt(60 ^ 2 + 30 ^ 2), Cotes(0).Valeur)
+        Proche(60, Cotes(1).Valeur)
+        Proche(30, Cotes(2).Valeur)
+        Proche(80 * 60 / Math.Sqrt(60 ^ 2 + 30 ^ 2), Cotes(3).Valeur)
+        ' Dessin draws each one with its label, where Editer then picks it.
+        Sur(Sub() P.Refresh())
+        For i As Integer = 3 To 6
+            Assert.IsType(Of Rectangle)(Etiquettes(i))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub UnTexteSaisiSePoseOùLOnCliqueEtEntréeLeGarde()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Dialogue(Sub() Bouton(P, P.BoutonTexte), Sub(f) Saisie(f).Text = "ESSAI")
+        Clic(P, 20, 10)
+        Touche(P, Keys.Enter)
+        Dim T As Texte = Géométrie(1)
+        Assert.Equal("ESSAI", T.Chaine)
+        Proche(20, T.Position.X)
+    End Sub
+
+    <Fact>
+    Public Sub EffacerAvecEntréeMasqueUneCourbeMiCôEtRappelerLaRamène()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Bouton(P, P.BoutonCourbe)
+        Clic(P, -60, -20)
+        Clic(P, -30, -40)
+        Clic(P, 0, -20)
+        Touche(P, Keys.Enter)
+        Menu(P.MnuAffichage, P.MnuAffichageEffacer)
+        Touche(P, Keys.Enter)
+        Assert.False(CType(Géométrie(1), CourbeLT).Visible)
+        Menu(P.MnuAffichage, P.MnuAffichageRappeler)
+        Clic(P, -30, -40)
+        Assert.True(CType(Géométrie(1), CourbeLT).Visible)
+    End Sub
+
+    <Fact>
+    Public Sub LesPropriétésDUneDroiteLimitéeSontSurPlusieursLignesAvecSaLongueur()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Droite(P, 0, 0, 100, 0)
+        Menu(P.MnuModifier, P.MnuModifierLimiter)
+        Clic(P, 80, 0)
+        Clic(P, 50, 0)
+        Dim Lignes As String() = Nothing
+        Sur(Sub() P.MnuEditerPropriétés.PerformClick())
+        Clic(P, 90, 0, Sub(f) Lignes = CType(f, FeuillePropriétés).ZoneTexte.Lines)
+        Assert.Equal("DROITE", Lignes(0))
+        Dim Longueur As String = Lignes.First(Function(l) l.StartsWith("Longueur"))
+        Proche(50, Val(Longueur.Substring(11).Replace(",", ".")))
+    End Sub
+
+    <Fact>
+    Public Sub EchapAnnuleLeDernierTracé()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Droite(P, 0, 0, 100, 0)
+        Droite(P, 0, 50, 100, 50)
+        Touche(P, Keys.Escape)
+        Assert.Equal(1, Géométrie.Count)
+    End Sub
+
+    Private Function Saisie(f As Control) As TextBox
+        For Each c As Control In f.Controls
+            If TypeOf c Is TextBox Then Return c
+            Dim t As TextBox = Saisie(c)
+            If t IsNot Nothing Then Return t
+        Next
+        Return Nothing
+    End Function
+End Class
