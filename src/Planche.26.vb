@@ -291,6 +291,7 @@ Partial Public Class Planche
     Public Sub ProcédureDidactique()
         ' Procédure didactique.
         Mode = "Didactique"
+        NroDidact = 1
 
         ' The loop only ends once Mode is no longer "Didactique". Step 21 sets it to "STOP". Each
         ' pass blocks on a modal dialog, and the step shown is read again from NroDidact every
