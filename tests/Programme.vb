@@ -16,8 +16,6 @@ Public Class Arrêt
         If Fmère IsNot Nothing AndAlso Fmère.IsHandleCreated Then
             ToutFermer()
             Fmère.Invoke(Sub() Fmère.DialogResult = DialogResult.Cancel)
-            ' Mono's modal loop notices the close only on its next message.
-            If Fmère.IsHandleCreated Then Fmère.BeginInvoke(Sub() Application.DoEvents())
             Fil.Join(2000)
         End If
     End Sub
@@ -31,17 +29,24 @@ Public Module Programme
     Friend Fil As Thread
 
     Public Sub Démarrer()
-        If Fil Is Nothing Then
-            Fil = New Thread(AddressOf ModuleGlobal.Main)
-            Fil.SetApartmentState(ApartmentState.STA)
-            Fil.IsBackground = True
-            Fil.Start()
-        End If
+        If Fil IsNot Nothing Then Exit Sub
+        Fil = New Thread(AddressOf ModuleGlobal.Main)
+        Fil.SetApartmentState(ApartmentState.STA)
+        Fil.IsBackground = True
+        Fil.Start()
         Dim Limite As Date = Now.AddSeconds(60)
         Do Until Fmère IsNot Nothing AndAlso Fmère.IsHandleCreated AndAlso Fmère.Visible
             If Now > Limite Then Throw New TimeoutException("La fenêtre principale ne s'ouvre pas")
             Thread.Sleep(50)
         Loop
+        ' Sub Main reads the runner's own command line as a project file to open, and says it
+        ' cannot: that message is closed.
+        Thread.Sleep(500)
+        Fmère.Invoke(Sub()
+                         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                             If f IsNot Fmère AndAlso f.Modal Then f.DialogResult = DialogResult.Cancel
+                         Next
+                     End Sub)
     End Sub
 
     ''' <summary>
