@@ -132,9 +132,9 @@ Partial Public Class FeuilleMère
                         T1 = LireTexte(FF)
                         Géométrie.Add(T1)
                     Case "Vallevo.ModuleGéométrie+Zone"
-                        ' A Zone entry stops the whole read. Objects after it, the windows and the
-                        ' links are not loaded.
-                        GoTo FinLecture         ' pour MCP extraction de zone
+                        Dim Z1 As ModuleGéométrie.Zone
+                        Z1 = LireZone(FF)
+                        Géométrie.Add(Z1)
                     Case "Vallevo.ModuleGéométrie+Symbole"
                         Dim SG As ModuleGéométrie.Symbole
                         SG = LireSymbole(FF)
@@ -159,8 +159,6 @@ Partial Public Class FeuilleMère
                 Input(FF, Ordre)
                 If Ordre = "Vallevo.QuatreVues" Then
                     Vues4 = LireQuatreVues3D(FF)      ' QuatreVuesChargeEntête aussi utilisée par Planche.LoadChargeEntête
-                    Vues4.MdiParent = Me
-                    Vues4.Show()
                 Else
                     If Ordre = "Vallevo.Planche" Then
                         FeuilleDessin = LirePlanche(FF)

@@ -224,8 +224,14 @@ Partial Public Class FeuilleMère
         Write(FF, Page3D.VueP.Profondeur)
     End Sub
 
+    ''' <summary>
+    ''' The window is shown before its matrices are read, because its Load writes the default
+    ''' views; Cadrage then centres the views read.
+    ''' </summary>
     Private Function LireQuatreVues3D(ByVal FF As Integer) As QuatreVues
         LireQuatreVues3D = New QuatreVues
+        LireQuatreVues3D.MdiParent = Me
+        LireQuatreVues3D.Show()
         LireMatrice(FF, LireQuatreVues3D.VueF.Matrice)
         Input(FF, LireQuatreVues3D.VueF.Profondeur)
         LireMatrice(FF, LireQuatreVues3D.VueG.Matrice)
@@ -234,6 +240,7 @@ Partial Public Class FeuilleMère
         Input(FF, LireQuatreVues3D.VueD.Profondeur)
         LireMatrice(FF, LireQuatreVues3D.VueP.Matrice)
         Input(FF, LireQuatreVues3D.VueP.Profondeur)
+        LireQuatreVues3D.Cadrage()
     End Function
     'Ecriture Planche
     Private Sub EcrirePlanche(ByVal FF As Integer, ByVal Planche As Planche)
@@ -319,6 +326,7 @@ Partial Public Class FeuilleMère
         If FichiersRécents.Count = 0 Then     'Gestion de La liste des derniers fichiers ouverts
             MnuFichierRécents.Enabled = False
             MnuFichierDernier.Enabled = False
+            CopieMenuFichier(sender)
             Exit Sub
         Else
             MnuFichierRécents.Enabled = True
@@ -357,7 +365,26 @@ Partial Public Class FeuilleMère
                 End If
             End If
         End If
+        CopieMenuFichier(sender)
         HelpProvider1.SetHelpKeyword(Me, "Fichiers")
+    End Sub
+
+    ''' <summary>
+    ''' Under Mono a maximized child shows a copy of this menu, made once when the child opens, so
+    ''' the states just set are copied to the items of the menu shown (same order, as the
+    ''' children's Fichier menus are empty).
+    ''' </summary>
+    Private Sub CopieMenuFichier(ByVal Montré As Object)
+        If Montré Is MnuFichier Then Exit Sub
+        With CType(Montré, MenuItem)
+            .MenuItems(MnuFichierDernier.Index).Enabled = MnuFichierDernier.Enabled
+            .MenuItems(MnuFichierRécents.Index).Enabled = MnuFichierRécents.Enabled
+            For Each item As MenuItem In MnuFichierRécents.MenuItems
+                .MenuItems(MnuFichierRécents.Index).MenuItems(item.Index).Text = item.Text
+                .MenuItems(MnuFichierRécents.Index).MenuItems(item.Index).Enabled = item.Enabled
+                .MenuItems(MnuFichierRécents.Index).MenuItems(item.Index).Visible = item.Visible
+            Next
+        End With
     End Sub
 
     'Menu fichier dernier  

@@ -129,6 +129,10 @@ Partial Public Class FeuilleMère
         HelpProvider1.HelpNamespace = ChmPath & "\Micosysteme.chm"
         HelpProvider1.SetHelpNavigator(Me, HelpNavigator.KeywordIndex)
         HelpProvider1.SetHelpKeyword(Me, "Généralités")
+        ' Under Mono the MDI client area covers the window and takes the right-click itself.
+        For Each c As Control In Controls
+            If TypeOf c Is MdiClient Then c.ContextMenu = MenuContextuel
+        Next
         ' The start folder is MesPlans if it exists, otherwise MesDocuments. After that it becomes
         ' the folder of the most recent file, unless that folder is ProgFile.
         DernierChemin = MesPlans

@@ -8,10 +8,10 @@ Public Class FeuilleProjet
     Dim Standard As String = "(?)"
 
     ''' <summary>
-    ''' Runs on every activation, not only the first, so each return to this form reloads the unit
+    ''' Runs once when the dialog opens (Mono does not raise Activated for it), and loads the unit
     ''' and sizes from ModuleGlobal.Unité and Espace.
     ''' </summary>
-    Private Sub FeuilleProjet_Activated(sender As Object, e As EventArgs) Handles Me.Activated
+    Private Sub FeuilleProjet_Load(sender As Object, e As EventArgs) Handles Me.Load
         ' Calcul de l'encombrement par rapport aux données initiales
         ' Recherche de l'unité courante
         OptionUnité = ModuleGlobal.Unité
@@ -118,7 +118,7 @@ Public Class FeuilleProjet
 
     Private Sub mmUnité_TextChanged(sender As Object, e As EventArgs) Handles mmUnité.TextChanged
         ' Modified is only true after typing, because setting Text in code clears it, so the value
-        ' written on activation does not come back here.
+        ' written on opening does not come back here.
         If mmUnité.Modified Then
             OptionUnité = Numcara(mmUnité.Text)
             TitreEspace.Text = " - "
@@ -258,7 +258,7 @@ Public Class FeuilleProjet
     End Sub
 
     Private Sub TextBoxTaille_TextChanged(sender As Object, e As EventArgs) Handles TextBoxTaille.TextChanged
-        ' Inverse of the Taille calculation on activation: 932.66 mm gives back an extent of 1000.
+        ' Inverse of the Taille calculation on opening: 932.66 mm gives back an extent of 1000.
         Taille = Numcara(TextBoxTaille.Text) * OptionUnité
         Encombrement = Taille / (1 - Garde)
     End Sub
