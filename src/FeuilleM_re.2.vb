@@ -249,7 +249,9 @@ Partial Public Class FeuilleMère
 
     Private Sub MnuQuitter_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuQuitter.Click
         HelpProvider1.SetHelpKeyword(Me, "Quitter")
-        Me.Close()
+        ' The main window is shown with ShowDialog, and Mono's Close does not end it; ending the
+        ' dialog closes it, through Closing, on both runtimes.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Public Sub MnuAbout_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuAbout.Click
