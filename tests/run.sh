@@ -23,7 +23,7 @@ xvfb=$!
 sleep 2
 runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48)/xunit.console.exe
 cd tests/bin/Debug/net48
-DISPLAY=:$disp LANG=fr_FR.UTF-8 MONO_IOMAP=all timeout 1800 mono "$runner" Vallevo.Tests.dll -noshadow -noappdomain -nologo 2>&1 | tee $log | grep -v '^  at \|^$'
+HOME=$(mktemp -d) DISPLAY=:$disp LANG=fr_FR.UTF-8 MONO_IOMAP=all timeout 1800 mono "$runner" Vallevo.Tests.dll -noshadow -noappdomain -nologo 2>&1 | tee $log | grep -v '^  at \|^$'
 cd "$root"
 kill $xvfb 2>/dev/null
 
