@@ -197,7 +197,7 @@ Partial Public Class QuatreVues
             Voir(Surface1)
             Dialogue.Text = "0 <= u <= 1"
             Dialogue.Nombre = 0.5
-            If Dialogue.ShowDialog() = System.Windows.Forms.DialogResult.Yes Then
+            If Dialogue.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 u = Dialogue.Nombre
                 ' u is clamped to [0, 1], so 1.3 becomes 1 and -0.2 becomes 0.
                 If u < 0.0# Then u = 0.0#

@@ -285,8 +285,8 @@ Partial Public Class QuatreVues
         ' takes the top-left, VueG the top-right, VueD the bottom-left and VueP the bottom-right.
         ' VueF is sized first because the others are derived from it.
         VueF.Width = Me.PointToClient(Cursor.Position).X
-        VueF.Height = Me.PointToClient(Cursor.Position).Y
-        VueD.Top = VueF.Height
+        VueF.Height = Me.PointToClient(Cursor.Position).Y - VueF.Top
+        VueD.Top = VueF.Top + VueF.Height
         VueD.Width = VueF.Width
         ' The toolbar height is taken off so the bottom views do not run under BarreOutils.
         VueD.Height = Me.ClientSize.Height - BarreOutils.Height - VueF.Height

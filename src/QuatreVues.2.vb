@@ -26,4 +26,15 @@ Partial Public Class QuatreVues
         MyBase.Dispose(disposing)
     End Sub
 
+    ''' <summary>
+    ''' Under Mono a form's Refresh does not repaint the picture box inside each Vue, so every view
+    ''' is refreshed here as well.
+    ''' </summary>
+    Public Overrides Sub Refresh()
+        MyBase.Refresh()
+        For Each Ct As Control In Me.Controls
+            If TypeOf Ct Is Vue Then Ct.Refresh()
+        Next
+    End Sub
+
 End Class

@@ -379,7 +379,7 @@ Partial Public Class QuatreVues
             Dim Déplace As Déplacement
 
             'VecO est dans le plan perpendiculaire à l'axe sur lequel a été déplacé le pointeur de la souris
-            Dim VecF As New Vecteur(VueF.Matrice(0, 2), VueF.Matrice(1, 2), VueF.Matrice(2, 2))
+            Dim VecF As New Vecteur(VueP.Matrice(0, 2), VueP.Matrice(1, 2), VueP.Matrice(2, 2))
             Dim VecP As Vecteur = ProdVect(VecO, VecF)
             If VecP.Longueur < 0.1 Then Exit Sub
 

@@ -71,6 +71,10 @@ Partial Public Class QuatreVues
                 CourbesIntersection()
             Case "Courbe hélice"
                 CourbeHélice(Vue, X, Y, Z)
+            Case "Iso U"
+                CourbeIsoU()
+            Case "Iso V"
+                CourbeIsoV()
                 '################ Surfaces ##################
             Case "contour surface"
                 ContourSurface()

@@ -162,7 +162,7 @@ Public Class Vue
         Pt = Replace(Pt, Matrice)
         ' Génération de la droite qui délimite le plan horizontal de référence de l'objet
         ' Cette droite est issue du clic et dirigée suivant les Z dans les deux sens
-        DClick = New Droite
+        DClick = New Droite(0, 1)
         ' This line passes through the clicked point along the view depth, from -1000000 to
         ' +1000000, whatever Profondeur is. It is rebuilt on every button press, not only the left
         ' one.
