@@ -36,6 +36,21 @@ Friend Module Espace3DOutils
     End Sub
 
     ''' <summary>
+    ''' Clicks a toolbar button (0 POINT, 1 DROITE, 2 CERCLE, 3 COURBE, 4 SURFACE, 5 PLAN), which
+    ''' clears the work in progress before its right-click menu is used.
+    ''' </summary>
+    Friend Sub Outil(ByVal F As QuatreVues, ByVal N As Integer)
+        GetType(QuatreVues).GetMethod("BarreOutils_ButtonClick", Privé).Invoke(F, New Object() {F.BarreOutils, New ToolBarButtonClickEventArgs(F.BarreOutils.Buttons(N))})
+    End Sub
+
+    ''' <summary>
+    ''' A corner of the square by which a plane is drawn, where a click picks it.
+    ''' </summary>
+    Friend Function Coin(ByVal Pl As Plan) As Coordonnées
+        Return Déplace(New Coordonnées(30 / Echelle, 30 / Echelle, 0), Pl.Matrice, Pl.Décalage)
+    End Function
+
+    ''' <summary>
     ''' Sends a key to the window's key handler.
     ''' </summary>
     Friend Sub Touche(ByVal F As QuatreVues, ByVal K As Keys)
