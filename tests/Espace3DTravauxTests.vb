@@ -143,4 +143,164 @@ Public Class Espace3DTravauxTests
         Assert.Equal(4, Points.Count)
         Assert.Equal(10, Points(3).Z, 6)
     End Sub
+
+    <Fact>
+    Public Sub EffacerRappelerSupprimerUnPoint()
+        Dim F As QuatreVues = Ouvrir()
+        Dim Etats As New List(Of String)
+        Sur(Sub()
+                Géométrie.Add(P(10, 10, 0))
+                Géométrie.Add(P(30, 10, 0))
+                F.MnuAffichage.PerformSelect()
+                F.MnuAffichageEffacer.PerformClick()
+                Clic(F.VueD, 10, 10, 0)
+                Etats.Add(String.Join(" ", Géométrie.Cast(Of Point3D).Select(Function(q) q.Visible)))
+                F.MnuAffichage.PerformSelect()
+                F.MnuAffichageRappeler.PerformClick()
+                Clic(F.VueD, 10, 10, 0)
+                Etats.Add(String.Join(" ", Géométrie.Cast(Of Point3D).Select(Function(q) q.Visible)))
+                F.MnuAffichage.PerformSelect()
+                F.MnuAffichageEffacer.PerformClick()
+                Clic(F.VueD, 30, 10, 0)
+                F.MnuAffichage.PerformSelect()
+                F.MnuAffichageSupprimer.PerformClick()
+                Clic(F.VueD, 30, 10, 0)
+                Etats.Add(String.Join(" ", Géométrie.Cast(Of Point3D).Select(Function(q) q.X)))
+            End Sub)
+        Assert.Equal({"False True", "True True", "10"}, Etats)
+    End Sub
+
+    <Fact>
+    Public Sub EspaceAutomatiqueEncadreLesElements()
+        Dim F As QuatreVues = Ouvrir()
+        Dim Bornes As New List(Of Double)
+        Sur(Sub()
+                Géométrie.Add(P(-10, 0, 5))
+                Géométrie.Add(P(100, 50, 20))
+                F.MnuAffichageAutomatique.PerformClick()
+                Bornes.AddRange({Espace.Xmini, Espace.Xmaxi, Espace.Ymaxi, Espace.Zmini})
+            End Sub)
+        Assert.Equal({-11, 110, 55, 4.5}, Bornes.Select(Function(b) Math.Round(b, 6)))
+    End Sub
+
+    <Fact>
+    Public Sub TranslationPuisCopieDéplacée()
+        Dim F As QuatreVues = Ouvrir()
+        Dim Points As New List(Of Point3D)
+        Sur(Sub()
+                Géométrie.Add(P(0, 0, 0))
+                Géométrie.Add(P(10, 5, 0))
+                Géométrie.Add(P(30, 30, 0))
+                Copie = True
+                F.MnuDep.PerformSelect()
+                F.MnuDepTranslation.PerformClick()
+                Clic(F.VueD, 0, 0, 0)
+                Clic(F.VueD, 10, 5, 0)
+                Clic(F.VueD, 30, 30, 0)
+                Points = Éléments(Of Point3D)()
+            End Sub)
+        Assert.Equal(4, Points.Count)
+        Assert.Equal(40, Points(3).X, 6)
+        Assert.Equal(35, Points(3).Y, 6)
+    End Sub
+
+    <Fact>
+    Public Sub UneSuiteDeDeuxDéplacementsLesAppliqueLUnPuisLAutre()
+        Dim F As QuatreVues = Ouvrir()
+        Dim Attendu, Obtenu As Coordonnées
+        Sur(Sub()
+                Déplacements = New Collection
+                Géométrie.Add(P(0, 0, 0))
+                Géométrie.Add(P(10, 5, 0))
+                Géométrie.Add(P(20, 0, 0))
+                F.MnuDep.PerformSelect()
+                F.MnuDepTranslation.PerformClick()
+                Clic(F.VueD, 0, 0, 0)
+                Clic(F.VueD, 10, 5, 0)
+                F.MnuDep.PerformSelect()
+                F.MnuDepHomothétie.PerformClick()
+                Répondre(Valeur(2))
+                Clic(F.VueD, 20, 0, 0)
+                Dim M As New Coordonnées(3, 4, 5)
+                For Each D As Déplacement In Déplacements
+                    M = Déplace(M, D.Matrice, D.Vecteur)
+                Next
+                Attendu = M
+                F.MnuDep.PerformSelect()
+                Répondre(Sub(d As Form)
+                             Dim S As SuiteDéplacements = d
+                             S.ListBox1.SetSelected(0, True)
+                             S.ListBox1.SetSelected(1, True)
+                             S.Button1.PerformClick()
+                         End Sub)
+                F.MnuDepSuite.PerformClick()
+                Obtenu = Déplace(New Coordonnées(3, 4, 5), Déplacement1.Matrice, Déplacement1.Vecteur)
+            End Sub)
+        Assert.Equal("Suite", Déplacement1.Typ)
+        Assert.Equal(Attendu.X, Obtenu.X, 6)
+        Assert.Equal(Attendu.Y, Obtenu.Y, 6)
+        Assert.Equal(Attendu.Z, Obtenu.Z, 6)
+    End Sub
+
+    <Fact>
+    Public Sub ModifierLOrigineDUneDroiteParValeurs()
+        Dim F As QuatreVues = Ouvrir()
+        Dim L As Droite
+        Sur(Sub()
+                Géométrie.Add(Ligne(0, 0, 0, 40, 0, 0))
+                F.MnuEditer.PerformClick()
+                Clic(F.VueD, 20, 0, 0)
+                F.Shift = True
+                Répondre(Sub(d As Form)
+                             Dim E As EditeurPoint = d
+                             E.ValX = -5 : E.valY = 6 : E.valZ = 7
+                         End Sub)
+                Clic(F.VueD, 2, 0, 0)
+                Touche(F, Keys.Enter)
+                L = Géométrie(1)
+            End Sub)
+        Assert.Equal(-5, L.Pt0.X, 6)
+        Assert.Equal(7, L.Pt0.Z, 6)
+        Assert.Equal(40, L.Pt1.X, 6)
+    End Sub
+
+    <Fact>
+    Public Sub CopierUnPlanEtUneSurfacePuisLesCollerDansUnAutreProjet()
+        Dim F As QuatreVues = Ouvrir()
+        Dim Types As New List(Of String)
+        Dim Projet As String = Fmère.Racine
+        Sur(Sub()
+                Dim Pl As New Plan(New Coordonnées(0, 0, 30), New Vecteur(0, 0, 1))
+                Pl.Visible = True
+                Géométrie.Add(Pl)
+                Géométrie.Add(Nappe())
+                F.MenuEdit.PerformSelect()
+                F.MnuCopier.PerformClick()
+                F.MnuEffacerTousTypes.PerformClick()
+                Clic(F.VueD, Coin(Pl))
+                Clic(F.VueD, 20, 40, 10)
+            End Sub)
+        Fmère.Racine = "Autre projet"
+        F = Ouvrir()
+        Sur(Sub()
+                F.MenuEdit.PerformSelect()
+                F.MnuColler.PerformClick()
+                Types = Géométrie.Cast(Of Object).Select(Function(o) o.GetType.Name).ToList
+            End Sub)
+        Fmère.Racine = Projet
+        Assert.Equal({"Plan", "Surface"}, Types)
+    End Sub
+
+    <Fact>
+    Public Sub NouveauDessin2DDepuisLaVueDeFace()
+        Dim F As QuatreVues = Ouvrir()
+        Dim Matrice(,) As Double = Nothing
+        Sur(Sub()
+                F.Activate()
+                Fmère.MnuFenêtreNouveauDessin2D.PerformClick()
+                Clic(F.VueF, 0, 0, 0)
+                Matrice = Fmère.MdiChildren.OfType(Of Planche).Single.Dessin1.Matrice
+            End Sub)
+        Assert.Equal(F.VueF.Matrice, Matrice)
+    End Sub
 End Class
