@@ -59,6 +59,8 @@ Public Class Espace3DMiCôTests
                 Copie.Sélectionné = Pl
                 Copie.Sélectionné = Nappe()
                 Copie.Sélectionné = SB
+                Copie.Sélectionné = Courbe(New Coordonnées(0, 0, 0), New Coordonnées(20, 10, 5), New Coordonnées(40, 0, 0))
+                Copie.Sélectionné = New Cercle(Ligne(0, 0, 0, 0, 0, 10), New Point3D(7, 0, 0), 0)
                 My.Computer.Clipboard.SetData("CopieAcoller", Copie)
                 Dim Collé As CopieAcoller = My.Computer.Clipboard.GetData("CopieAcoller")
                 ' On Windows a private clipboard format goes through serialization.
@@ -75,7 +77,9 @@ Public Class Espace3DMiCôTests
                 Rendus.Add(Math.Round(Collé(3).D, 6))
                 Rendus.Add(UBound(Collé(4).Trame, 2) = UBound(Nappe().Trame, 2))
                 Rendus.Add(Collé(5).Trame(1, 1).Z = SB.Trame(1, 1).Z)
+                Rendus.Add(Collé(6).Lieu(2).Z)
+                Rendus.Add(Collé(7).Rayon)
             End Sub)
-        Assert.Equal({"Point3D", "Droite", "Plan", "Surface", "SurfaceBézier", "3", "5", CStr(Math.Round(30 / Math.Sqrt(2), 6)), "True", "True"}, Rendus)
+        Assert.Equal({"Point3D", "Droite", "Plan", "Surface", "SurfaceBézier", "CourbeLT", "Cercle", "3", "5", CStr(Math.Round(30 / Math.Sqrt(2), 6)), "True", "True", "5", "7"}, Rendus)
     End Sub
 End Class

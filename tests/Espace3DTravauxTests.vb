@@ -177,8 +177,10 @@ Public Class Espace3DTravauxTests
         Sur(Sub()
                 Géométrie.Add(P(-10, 0, 5))
                 Géométrie.Add(P(100, 50, 20))
+                Dim Avant As StructureEspace = Espace
                 F.MnuAffichageAutomatique.PerformClick()
                 Bornes.AddRange({Espace.Xmini, Espace.Xmaxi, Espace.Ymaxi, Espace.Zmini})
+                Espace = Avant
             End Sub)
         Assert.Equal({-11, 110, 55, 4.5}, Bornes.Select(Function(b) Math.Round(b, 6)))
     End Sub
