@@ -17,7 +17,7 @@ Public Class Espace3DMiCôTests
                 Géométrie.Add(Nappe())
                 Dim Où As Coordonnées
                 For Each Cible As Coordonnées In {New Coordonnées(20, -30, 10), New Coordonnées(40, 40, 0)}
-                    Clic(F.VueD, Cible)
+                    ClicVue(F.VueD, Cible)
                     Dim Quoi As String = "Courbe MiCô Surface MiCô"
                     Dim Rang As Integer = Repère(Quoi, Où, PréciRep / Echelle)
                     Trouvés.Add(Quoi & " " & Rang)
@@ -36,7 +36,7 @@ Public Class Espace3DMiCôTests
                 F.MnuAffichage.PerformSelect()
                 F.MnuAffichageEffacer.PerformClick()
                 F.MnuEffacerCourbes.PerformClick()
-                Touche(F, Keys.Enter)
+                ToucheEspace(F, Keys.Enter)
                 Visibles.AddRange(Géométrie.Cast(Of Object).Select(Function(o) CBool(o.Visible)))
             End Sub)
         Assert.Equal({False, True}, Visibles)

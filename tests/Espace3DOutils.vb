@@ -25,14 +25,14 @@ Friend Module Espace3DOutils
     ''' <summary>
     ''' Presses a mouse button over the pixel where the view draws P, as the picture box does.
     ''' </summary>
-    Friend Sub Clic(ByVal V As Vue, ByVal P As Coordonnées, Optional ByVal Bouton As MouseButtons = MouseButtons.Left)
+    Friend Sub ClicVue(ByVal V As Vue, ByVal P As Coordonnées, Optional ByVal Bouton As MouseButtons = MouseButtons.Left)
         Dim C As Coordonnées = Déplace(P, V.Matrice)
         Dim E As New MouseEventArgs(Bouton, 1, CInt(V.H0 + C.X * Echelle), CInt(V.PictureBox1.Height - (V.V0 + C.Y * Echelle)), 0)
         GetType(Vue).GetMethod("PictureBox1_MouseDown", Privé).Invoke(V, New Object() {V.PictureBox1, E})
     End Sub
 
-    Friend Sub Clic(ByVal V As Vue, ByVal X As Double, ByVal Y As Double, ByVal Z As Double)
-        Clic(V, New Coordonnées(X, Y, Z))
+    Friend Sub ClicVue(ByVal V As Vue, ByVal X As Double, ByVal Y As Double, ByVal Z As Double)
+        ClicVue(V, New Coordonnées(X, Y, Z))
     End Sub
 
     ''' <summary>
@@ -53,7 +53,7 @@ Friend Module Espace3DOutils
     ''' <summary>
     ''' Sends a key to the window's key handler.
     ''' </summary>
-    Friend Sub Touche(ByVal F As QuatreVues, ByVal K As Keys)
+    Friend Sub ToucheEspace(ByVal F As QuatreVues, ByVal K As Keys)
         GetType(QuatreVues).GetMethod("QuatreVues_KeyDown", Privé).Invoke(F, New Object() {F, New KeyEventArgs(K)})
     End Sub
 
@@ -92,6 +92,13 @@ Friend Module Espace3DOutils
                                f.DialogResult = DialogResult.OK
                            End Sub
         T.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Stops the answers, so that they do not reach the dialogs of the tests that follow.
+    ''' </summary>
+    Friend Sub FinRéponses()
+        If Minuterie IsNot Nothing Then Sur(Sub() Minuterie.Stop())
     End Sub
 
     ''' <summary>

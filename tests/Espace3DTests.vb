@@ -7,6 +7,11 @@ Imports System.Reflection
 ''' </summary>
 <Collection("Programme")>
 Public Class Espace3DTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        FinRéponses()
+    End Sub
     <Fact>
     Public Sub UnClicSurUneDroitePrendSonMilieu()
         Dim F As QuatreVues = Ouvrir()
@@ -14,7 +19,7 @@ Public Class Espace3DTests
         Sur(Sub()
                 Géométrie.Add(Ligne(0, 0, 0, 40, 20, 0))
                 F.MnuPointMilieu.PerformClick()
-                Clic(F.VueD, 10, 5, 0)
+                ClicVue(F.VueD, 10, 5, 0)
                 Points = Éléments(Of Point3D)()
             End Sub)
         Assert.Single(Points)
@@ -30,10 +35,10 @@ Public Class Espace3DTests
                 Géométrie.Add(Nappe())
                 F.MnuCourbeIsoU.PerformClick()
                 Répondre(Valeur(0.5))
-                Clic(F.VueD, 0, 0, 0)
+                ClicVue(F.VueD, 0, 0, 0)
                 F.MnuCourbeIsoV.PerformClick()
                 Répondre(Valeur(0.25))
-                Clic(F.VueD, 40, 40, 0)
+                ClicVue(F.VueD, 40, 40, 0)
                 Courbes = Éléments(Of CourbeLT)()
             End Sub)
         Assert.Equal("", String.Join("|", Messages))
@@ -47,7 +52,7 @@ Public Class Espace3DTests
         Sur(Sub()
                 Cursor.Position = F.PointToScreen(New Point(300, 250))
                 F.MnuAffichageRecadrer.PerformClick()
-                Clic(F.VueF, 0, 0, 0)
+                ClicVue(F.VueF, 0, 0, 0)
                 Bords.AddRange({F.VueF.Top - F.BarreOutils.Height, F.VueD.Top - F.VueF.Bottom, F.VueD.Bottom - F.ClientSize.Height, F.VueP.Top - F.VueG.Bottom})
             End Sub)
         Assert.Equal({0, 0, 0, 0}, Bords)
@@ -84,7 +89,7 @@ Public Class Espace3DTests
                 For Each V As Vue In {F.VueF, F.VueG, F.VueD, F.VueP}
                     AddHandler V.PictureBox1.Paint, Sub() Peintes.Add(V)
                 Next
-                Clic(F.VueD, 0, 0, 0)
+                ClicVue(F.VueD, 0, 0, 0)
             End Sub)
         Assert.Equal(4, Peintes.Count)
     End Sub
