@@ -94,9 +94,14 @@ Partial Public Class Dessin
         ' The font size follows the same screen scale as the geometry. FacteurEcran is 1 while
         ' printing.
         MaPolice = New System.Drawing.Font(Police.FontFamily, Police.Size * Zoom * EchEcran * FacteurEcran)
+        ' Printed text is laid out in points: Mono's libgdiplus measures and places text in the
+        ' printer's points whatever the page unit, so millimetres would put it 72 / 25.4 off.
+        Dim Impression As Boolean = (Graphique.PageUnit = GraphicsUnit.Millimeter)
+        If Impression Then Graphique.PageUnit = GraphicsUnit.Point
         Longueur = Graphique.MeasureString(Texte, MaPolice, New SizeF(5000, 5000), Format, NbreCarac, NbreLignes)
         x = Position.X * RapportGlobal + H0 + dH
         y = V0 - (Position.Y * RapportGlobal + dV)
+        If Impression Then x *= 72 / 25.4 : y *= 72 / 25.4
         ' 0 centres the text on the point. 1 centres it only across its direction, so the text
         ' starts at the point. 2 ends the text at the point.
         Select Case Alignement
@@ -128,6 +133,7 @@ Partial Public Class Dessin
             Graphique.DrawRectangle(Trait, x, y, Longueur.Width, Longueur.Height)
         End If
         Graphique.DrawString(Texte, MaPolice, New SolidBrush(Couleur), x, y, Format)
+        If Impression Then Graphique.PageUnit = GraphicsUnit.Millimeter
         ' Only the last label drawn is kept here. Each call overwrites it.
         ModuleGlobal.Etiquette = New Rectangle(CType(x, Integer), CType(y, Integer), CType(Longueur.Width, Integer), CType(Longueur.Height, Integer))
     End Sub
