@@ -2,7 +2,8 @@ Imports System.IO
 
 ''' <summary>
 ''' The rules the sheet's jobs rest on: SVG positions at a drawing scale, concentric and tangent
-''' circles, where an edited line goes back, symbols linked to a circle, symbol picking at scale.
+''' circles, where an edited line goes back, symbols linked to a circle, symbol picking at scale, the
+''' printed title block.
 ''' </summary>
 <Collection("Programme")>
 Public Class PlancheRèglesTests
@@ -117,5 +118,35 @@ Public Class PlancheRèglesTests
         Menu(P.MnuAffichage, P.MnuAffichageEffacer)
         Clic(P, 330, 300)
         Assert.False(CType(Géométrie(1), Symbole).Visible)
+    End Sub
+
+    ''' <summary>
+    ''' Prints onto a page of points, as the printer stand-in's surface is.
+    ''' </summary>
+    Private Class VersImage
+        Inherits Drawing.Printing.PrintController
+        Public Image As New Bitmap(842, 595)
+        Public Overrides Function OnStartPage(document As Drawing.Printing.PrintDocument, e As Drawing.Printing.PrintPageEventArgs) As Graphics
+            Image.SetResolution(72, 72)
+            Dim g As Graphics = Graphics.FromImage(Image)
+            g.Clear(Color.White)
+            Return g
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub LeCartoucheImpriméResteDansSaBandeSousLeCadre()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Dim Page As New VersImage
+        P.Dessin1.PrintDocument1.PrintController = Page
+        Dialogue(Sub() P.MnuSortieImprimante.PerformClick(), Nothing)
+        Dim Noir = Function(x As Integer, y As Integer) Page.Image.GetPixel(x, y).GetBrightness < 0.5
+        ' An A4 sheet with a 7 mm margin, printed from 0.2 mm: the band's top line at 186.2 mm.
+        Dim Bande As Integer = CInt((210 - 2 * Marge + 0.2 - 10) * 72 / 25.4)
+        Assert.All(Enumerable.Range(30, 470), Sub(x) Assert.True(Noir(x, Bande - 1) Or Noir(x, Bande) Or Noir(x, Bande + 1)))
+        ' The scale and the title are written in the band, nothing above it.
+        Assert.Contains(Enumerable.Range(Bande + 3, 20), Function(y) Noir(100, y) Or Noir(700, y))
+        Assert.DoesNotContain(Enumerable.Range(5, Bande - 10), Function(y) Enumerable.Range(5, 750).Any(Function(x) Noir(x, y)))
     End Sub
 End Class
