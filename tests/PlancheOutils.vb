@@ -22,7 +22,7 @@ Friend Module PlancheOutils
 
     ''' <summary>
     ''' A left click at (H, V), after a repaint so that Dessin knows what it shows. Réponse, if
-    ''' given, fills the modal dialog the click opens, which is then closed with Résultat.
+    ''' given, fills each modal dialog the click opens, which is then closed with Résultat.
     ''' </summary>
     Public Sub Clic(P As Planche, H As Double, V As Double, Optional Réponse As Action(Of Form) = Nothing,
                     Optional Résultat As DialogResult = DialogResult.OK)
@@ -50,13 +50,13 @@ Friend Module PlancheOutils
     End Sub
 
     Private Function Répondre(Réponse As Action(Of Form), Résultat As DialogResult) As Timer
-        ' Only a dialog that opens after this call is answered.
+        ' Only dialogs that open after this call are answered, each one once.
         Dim Déjà As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList
         Dim Minuterie As New Timer With {.Interval = 50}
         AddHandler Minuterie.Tick, Sub()
                                        For Each f As Form In Application.OpenForms
                                            If f.Modal AndAlso f.Visible AndAlso Not Déjà.Contains(f) Then
-                                               Minuterie.Stop()
+                                               Déjà.Add(f)
                                                If Réponse IsNot Nothing Then Réponse(f)
                                                f.DialogResult = Résultat
                                                Exit For
