@@ -129,7 +129,7 @@ Partial Public Class Dessin
         Graphique.FillRectangle(Contour, x, y, Longueur.Width, Longueur.Height)
         If Encadré Then
             Dim Trait As New System.Drawing.Pen(Couleur)
-            Trait.Width = 0.2 * Zoom * EchEcran
+            Trait.Width = 0.2 * Zoom * EchEcran * If(Impression, 72 / 25.4, 1)
             Graphique.DrawRectangle(Trait, x, y, Longueur.Width, Longueur.Height)
         End If
         Graphique.DrawString(Texte, MaPolice, New SolidBrush(Couleur), x, y, Format)
