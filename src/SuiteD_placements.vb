@@ -20,12 +20,6 @@ Public Class SuiteDéplacements
         For Each i As Integer In ListBox1.SelectedIndices
             Dim Dépl As Déplacement = Déplacements.Item(i + 1)
             Dim M2(,) As Double = Dépl.Matrice
-            If M2 Is Nothing Then
-                ' A missing matrix stands for the identity; Déplace would otherwise skip the
-                ' translation.
-                M2 = New Double(2, 2) {}
-                M2(0, 0) = 1 : M2(1, 1) = 1 : M2(2, 2) = 1
-            End If
             ProdMat(Produit, Mat, M2)
             Mat = Produit
             Dim u As Coordonnées = Déplace(New Coordonnées(Vec.X, Vec.Y, Vec.Z), M2, Dépl.Vecteur)
