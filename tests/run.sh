@@ -6,7 +6,7 @@ cd "$(dirname "$0")/.."
 root=$(pwd)
 
 need=""
-for p in mono-complete xvfb xauth xdotool imagemagick cups printer-driver-cups-pdf; do
+for p in mono-complete xvfb xauth xdotool imagemagick cups printer-driver-cups-pdf fonts-dejavu-core; do
     dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
 done
 if [ -n "$need" ]; then
