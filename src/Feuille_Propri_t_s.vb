@@ -79,7 +79,7 @@ Public Class FeuillePropriétés
                 Texte += "Coordonnées" & vbCr
                 Texte += "H = " & Format(HV.X / Unité, Présentation) & vbCr
                 Texte += "V = " & Format(HV.Y / Unité, Présentation) & vbCr & vbCr
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Point1 = New Point3D(0, 0, 0)
             Case "Vallevo.ModuleGéométrie+Droite"
                 Droite1 = CType(Objet, Droite)
@@ -93,7 +93,7 @@ Public Class FeuillePropriétés
                 Texte += "H = " & Format(HV.X / Unité, Présentation) & vbCr
                 Texte += "V = " & Format(HV.Y / Unité, Présentation) & vbCr & vbCr
                 Texte += "Longueur = " & Format(DistPP(Droite1.Origine.Coor, Droite1.Extrémité.Coor) / Unité, Présentation) & vbCr & vbCr
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Droite1 = New Droite(0, 1) 'droite vide
             Case "Vallevo.ModuleGéométrie+Cercle"
                 Cercle1 = CType(Objet, Cercle)
@@ -145,7 +145,7 @@ Public Class FeuillePropriétés
                     Texte += "Or = " & Format(Arc.Alpha0 * 180 / PI, "0.##°") & vbCr
                     Texte += "Ex = " & Format(Arc.Alpha1 * 180 / PI, "0.##°") & vbCr & vbCr
                 End If
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Cercle1 = New Cercle(0, 2 * PI) 'cercle vide
             Case "Vallevo.ModuleGéométrie+Bézier"
                 Bézier1 = CType(Objet, Bézier)
@@ -167,7 +167,7 @@ Public Class FeuillePropriétés
                     Texte += "V = " & Format(HV.Y / Unité, Présentation) & vbCr & vbCr
                 Next i
                 Texte += "Longueur développée = " & Format(Bézier1.Longueur / Unité, Présentation) & vbCr & vbCr
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Bézier1 = New Bézier
             Case "Vallevo.ModuleGéométrie+CourbeLT"
                 CourbeLT1 = CType(Objet, CourbeLT)
@@ -194,7 +194,7 @@ Public Class FeuillePropriétés
                     Texte += "V = " & Format(HV.Y / Unité, Présentation) & vbCr & vbCr
                 Next i
                 Texte += "Longueur développée = " & Format(CourbeLT1.Longueur / Unité, Présentation) & vbCr & vbCr
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 CourbeLT1 = New CourbeLT
             ' Dimensions, texts, zones and symbols are handled only in this view, so the menu bar
             ' is hidden to keep the other views, which have no case for them, out of reach.
@@ -339,7 +339,7 @@ Public Class FeuillePropriétés
                 'affichage des cotes sur le dessin-----
                 Texte = Texte & vbCr & vbCr & "Position d'affichage : H = " & CStr(Math.Round(Cote1.PointTexte.Coor.X * Echelle)) _
                 & " mm    V = " & CStr(Math.Round(Cote1.PointTexte.Coor.Y * Echelle)) & " mm"
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Cote1 = New Cote
             Case "Vallevo.ModuleGéométrie+Texte"
                 MainMenuStrip.Visible = False
@@ -368,7 +368,7 @@ Public Class FeuillePropriétés
                     Case 2
                         Texte += vbCr & "Aligné à droite"
                 End Select
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Texte1 = New Texte
             Case "Vallevo.ModuleGéométrie+Zone"
                 MainMenuStrip.Visible = False
@@ -383,7 +383,7 @@ Public Class FeuillePropriétés
                 Texte += vbCr & "Rouge = " & Objet.Couleur.R 'rouge
                 Texte += "    Vert = " & Objet.Couleur.G 'vert
                 Texte += "    Bleu = " & Objet.Couleur.B 'bleu
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Zone1 = New Zone
 
             Case "Vallevo.ModuleGéométrie+Symbole"
@@ -409,7 +409,7 @@ Public Class FeuillePropriétés
                 End If
                 Texte += vbCr & "Position:  H= " & CStr(Math.Round(Symbole1.Position.X * Echelle)) & "    V= " & CStr(Math.Round(Symbole1.Position.Y * Echelle)) & vbCr
 
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Symbole1 = New Symbole
         End Select
 
@@ -435,7 +435,7 @@ Public Class FeuillePropriétés
                 Texte += "X = " & Format(Point1.X / Unité, Présentation) & vbCr
                 Texte += "Y = " & Format(Point1.Y / Unité, Présentation) & vbCr
                 Texte += "Z = " & Format(Point1.Z / Unité, Présentation) & vbCr & vbCr
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Point1 = New Point3D(0, 0, 0)
             Case "Vallevo.ModuleGéométrie+Droite"
                 Droite1 = CType(Objet, Droite)
@@ -449,7 +449,7 @@ Public Class FeuillePropriétés
                 Texte += "Y = " & Format(Droite1.Extrémité.Y / Unité, Présentation) & vbCr
                 Texte += "Z = " & Format(Droite1.Extrémité.Z / Unité, Présentation) & vbCr & vbCr
                 Texte += "Longueur = " & Format(DistPP(Droite1.Origine.Coor, Droite1.Extrémité.Coor) / Unité, Présentation) & vbCr & vbCr
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Droite1 = New Droite(0, 1)
             Case "Vallevo.ModuleGéométrie+Cercle"
                 Cercle1 = CType(Objet, Cercle)
@@ -487,7 +487,7 @@ Public Class FeuillePropriétés
                 Texte += " Y = " & Format(Matrice(1, 2), "0.######") & vbCr
                 Texte += " Z = " & Format(Matrice(2, 2), "0.######") & vbCr
 
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Cercle1 = New Cercle(0, 2 * PI) 'cercle vide
             Case "Vallevo.ModuleGéométrie+Bézier"
                 Bézier1 = CType(Objet, Bézier)
@@ -509,7 +509,7 @@ Public Class FeuillePropriétés
                     Texte += "Z = " & Format(HV.Z / Unité, Présentation) & vbCr & vbCr
                 Next i
                 Texte += "Longueur développée = " & Format(Bézier1.Longueur / Unité, Présentation) & vbCr & vbCr
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Bézier1 = New Bézier
             Case "Vallevo.ModuleGéométrie+CourbeLT"
                 CourbeLT1 = CType(Objet, CourbeLT)
@@ -537,7 +537,7 @@ Public Class FeuillePropriétés
                     Texte += "Z = " & Format(HV.Z / Unité, Présentation) & vbCr & vbCr
                 Next i
                 Texte += "Longueur développée = " & Format(CourbeLT1.Longueur / Unité, Présentation) & vbCr & vbCr
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 CourbeLT1 = New CourbeLT
         End Select
 
@@ -572,7 +572,7 @@ Public Class FeuillePropriétés
                 Texte += "Coordonnées" & vbCr
                 Texte += "H = " & Format(HV.X * Echelle, "0.## mm ") & vbCr
                 Texte += "V = " & Format(HV.Y * Echelle, "0.## mm ") & vbCr & vbCr
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Point1 = New Point3D(0, 0, 0)
             Case "Vallevo.ModuleGéométrie+Droite"
                 Droite1 = CType(Objet, Droite)
@@ -602,7 +602,7 @@ Public Class FeuillePropriétés
                     End If
                 End If
 
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Droite1 = New Droite(0, 1) 'droite vide
             Case "Vallevo.ModuleGéométrie+Cercle"
                 Cercle1 = CType(Objet, Cercle)
@@ -635,7 +635,7 @@ Public Class FeuillePropriétés
                         Texte += "Pointillé" & vbCr
                     End If
                 End If
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Cercle1 = New Cercle(0, 2 * PI) 'cercle vide
             Case "Vallevo.ModuleGéométrie+Bézier"
                 Bézier1 = CType(Objet, Bézier)
@@ -665,7 +665,7 @@ Public Class FeuillePropriétés
                         Texte += "Pointillé" & vbCr
                     End If
                 End If
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 Bézier1 = New Bézier
             Case "Vallevo.ModuleGéométrie+CourbeLT"
                 CourbeLT1 = CType(Objet, CourbeLT)
@@ -687,7 +687,7 @@ Public Class FeuillePropriétés
                         Texte += "Pointillé" & vbCr
                     End If
                 End If
-                ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+                ZoneTexte.Text = Texte
                 CourbeLT1 = New CourbeLT
         End Select
 
@@ -712,8 +712,15 @@ Public Class FeuillePropriétés
         Texte += "G = " & Objet.Couleur.G & vbCr
         Texte += "B = " & Objet.Couleur.B & vbCr & vbCr
         Texte += "Code : " & Objet.Couleur.ToArgb
-        ZoneTexte.Text = Texte.Replace(vbCr, vbLf)
+        ZoneTexte.Text = Texte
 
+    End Sub
+
+    ''' <summary>
+    ''' The texts break their lines with vbCr, which Mono's RichTextBox shows on one line.
+    ''' </summary>
+    Private Sub ZoneTexte_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ZoneTexte.TextChanged
+        If ZoneTexte.Text.Contains(vbCr) Then ZoneTexte.Text = ZoneTexte.Text.Replace(vbCr, vbLf)
     End Sub
 
     Private Sub MenuFigure_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuFigure.Click
