@@ -1415,6 +1415,7 @@ ErrNumcara:
         ' Fmère is assigned before it is shown. RécentsUpdate reads its recent-files menu, so it
         ' cannot run before this line.
         Fmère = New FeuilleMère()
+        Application.AddMessageFilter(New AideF1)
         Fmère.ShowDialog()
 
 

@@ -6,12 +6,14 @@ cd "$(dirname "$0")/.."
 root=$(pwd)
 
 need=""
-for p in mono-complete xvfb xauth xdotool imagemagick cups printer-driver-cups-pdf fonts-dejavu-core; do
+for p in mono-complete xvfb xauth xdotool imagemagick cups printer-driver-cups-pdf fonts-dejavu-core fp-utils locales; do
     dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
 done
 if [ -n "$need" ]; then
     apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $need >/dev/null || exit 1
 fi
+# The program runs under LANG=fr_FR.UTF-8, as start.sh sets it up.
+locale -a | grep -qx fr_FR.utf8 || localedef -i fr_FR -f UTF-8 fr_FR.UTF-8
 bash tests/printer.sh
 
 dotnet build tests/Vallevo.Tests.vbproj -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
