@@ -15,8 +15,6 @@ Public Class AideTests
         File.WriteAllText(Visionneuse, "#!/bin/sh" & vbLf & "echo ""$1"" > " & Trace & vbLf)
         Process.Start("chmod", "+x " & Visionneuse).WaitForExit()
         Environment.SetEnvironmentVariable("MONO_HELP_VIEWER", Visionneuse)
-        ' The help files lie beside the program, not beside the test runner.
-        ChmPath = Path.GetDirectoryName(GetType(Planche).Assembly.Location)
     End Sub
 
     Private Sub AideOuverte(Nom As String)

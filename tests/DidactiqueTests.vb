@@ -11,7 +11,6 @@ Public Class DidactiqueTests
         Dim Vus As New List(Of String)
         Dim Pas As Integer = 0
         Sur(Sub()
-                ChmPath = IO.Path.GetDirectoryName(GetType(Planche).Assembly.Location)
                 FichiersRécents.Add(ChmPath & "\Didact2D.cao")
                 NroDidact = 21
                 ' Each step is a modal FeuilleDidactique: note what the sheet shows, then go on.

@@ -30,6 +30,8 @@ Public Module Programme
 
     Public Sub Démarrer()
         If Fil IsNot Nothing Then Exit Sub
+        ' The program's own files (tutorial, help) lie beside the program, not beside the runner.
+        ChmPath = IO.Path.GetDirectoryName(GetType(Planche).Assembly.Location)
         Fil = New Thread(AddressOf ModuleGlobal.Main)
         Fil.SetApartmentState(ApartmentState.STA)
         Fil.IsBackground = True
