@@ -362,6 +362,7 @@ Partial Public Class FeuilleMère
         Elément1 = New Object
         Elément2 = New Object
         EntitésSélectionnées = New Collection
+        CopieMenu(MnuFenêtres, sender)
     End Sub
 
 

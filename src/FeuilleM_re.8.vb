@@ -326,7 +326,7 @@ Partial Public Class FeuilleMère
         If FichiersRécents.Count = 0 Then     'Gestion de La liste des derniers fichiers ouverts
             MnuFichierRécents.Enabled = False
             MnuFichierDernier.Enabled = False
-            CopieMenuFichier(sender)
+            CopieMenu(MnuFichier, sender)
             Exit Sub
         Else
             MnuFichierRécents.Enabled = True
@@ -365,26 +365,8 @@ Partial Public Class FeuilleMère
                 End If
             End If
         End If
-        CopieMenuFichier(sender)
+        CopieMenu(MnuFichier, sender)
         HelpProvider1.SetHelpKeyword(Me, "Fichiers")
-    End Sub
-
-    ''' <summary>
-    ''' Under Mono a maximized child shows a copy of this menu, made once when the child opens, so
-    ''' the states just set are copied to the items of the menu shown (same order, as the
-    ''' children's Fichier menus are empty).
-    ''' </summary>
-    Private Sub CopieMenuFichier(ByVal Montré As Object)
-        If Montré Is MnuFichier Then Exit Sub
-        With CType(Montré, MenuItem)
-            .MenuItems(MnuFichierDernier.Index).Enabled = MnuFichierDernier.Enabled
-            .MenuItems(MnuFichierRécents.Index).Enabled = MnuFichierRécents.Enabled
-            For Each item As MenuItem In MnuFichierRécents.MenuItems
-                .MenuItems(MnuFichierRécents.Index).MenuItems(item.Index).Text = item.Text
-                .MenuItems(MnuFichierRécents.Index).MenuItems(item.Index).Enabled = item.Enabled
-                .MenuItems(MnuFichierRécents.Index).MenuItems(item.Index).Visible = item.Visible
-            Next
-        End With
     End Sub
 
     'Menu fichier dernier  

@@ -221,6 +221,21 @@ ErrNumcara:
 
     End Sub
     ''' <summary>
+    ''' Under Mono a maximized child window shows a copy of the menus, made once when it opens, so
+    ''' the states a Select handler has just set on its own items are copied, index by index, to
+    ''' the items of the menu shown (Montré, the handler's sender).
+    ''' </summary>
+    Public Sub CopieMenu(ByVal Original As MenuItem, ByVal Montré As Object)
+        If Montré Is Original Then Exit Sub
+        For Each item As MenuItem In Original.MenuItems
+            If item.Index >= Montré.MenuItems.Count Then Exit For
+            With Montré.MenuItems(item.Index)
+                .Enabled = item.Enabled : .Checked = item.Checked : .Text = item.Text : .Visible = item.Visible
+            End With
+            CopieMenu(item, Montré.MenuItems(item.Index))
+        Next
+    End Sub
+    ''' <summary>
     ''' Moves Fichier to the top of the recent list, caps the list at the menu size and saves the
     ''' whole list. Fmère must already exist, because its menu sets the limit.
     ''' </summary>

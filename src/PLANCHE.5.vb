@@ -634,6 +634,7 @@ Partial Public Class Planche
         Me.ToolTip1.AutoPopDelay = 5000
         Me.ToolTip1.InitialDelay = 500
         Me.ToolTip1.ReshowDelay = 100
+        Me.ToolTip1.ShowAlways = True
         '
         'MenuCercle
         '

@@ -173,6 +173,7 @@ Partial Public Class Planche
         Else
             MnuAffichageCadrillage.Checked = False
         End If
+        CopieMenu(MnuAffichage, sender)
 
     End Sub
 

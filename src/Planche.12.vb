@@ -155,6 +155,7 @@ Partial Public Class Planche
 
         ' Runs after the Count test, so a symmetry always leaves the inverse disabled.
         If Déplacement1.Typ = "Symétrie" Then Me.MnuDéplacementInverse.Enabled = False
+        CopieMenu(MnuDéplacement, sender)
     End Sub
 #End Region
 

@@ -249,6 +249,7 @@ Sortie:
         Else
             MnuFusionnerFigures.Enabled = False
         End If
+        CopieMenu(MnuFigure, sender)
     End Sub
 
     Private Sub MnuAssemblerFigure_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuAssemblerFigure.Click

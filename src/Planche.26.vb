@@ -204,6 +204,7 @@ Partial Public Class Planche
         Else
             Me.MnuColler.Enabled = False
         End If
+        CopieMenu(MnuEditer, sender)
     End Sub
 
     Private Sub MnuEditerPropriétés_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _

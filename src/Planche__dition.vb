@@ -352,6 +352,7 @@ Partial Public Class Planche
         & "et du format de dessin")
 
         Me.HelpProvider1.SetHelpKeyword(Me, "Planche")
+        CopieMenu(MnuPlanche, sender)
     End Sub
     Private Sub MnuPlancheFormat_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuPlancheFormat.Click
         Me.HelpProvider1.SetHelpKeyword(Me, "Format")

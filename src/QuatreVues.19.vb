@@ -56,6 +56,7 @@ Partial Public Class QuatreVues
         Else
             MnuAffichageInfoBulle.Checked = False
         End If
+        CopieMenu(MnuAffichage, sender)
     End Sub
 
     Private Sub MnuAffichageEffacer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuAffichageEffacer.Click
@@ -419,6 +420,7 @@ Partial Public Class QuatreVues
         Else
             AfficheInfoBulle("Sélectionner l'élément à déplacer" & Chr(13) & Déplacement1.Nom)
         End If
+        CopieMenu(MnuDep, sender)
     End Sub
 
     Private Sub MnuEditer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuEditer.Click

@@ -226,6 +226,7 @@ Partial Public Class QuatreVues
         Else
             MnuColler.Enabled = False
         End If
+        CopieMenu(MenuEdit, sender)
     End Sub
     Private Sub MenuEffacer_Popup(sender As Object, e As System.EventArgs) Handles MenuEffacer.Popup
         Dim ME_ As MenuItem
