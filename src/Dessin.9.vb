@@ -132,7 +132,17 @@ Partial Public Class Dessin
             Trait.Width = 0.2 * Zoom * EchEcran * If(Impression, 72 / 25.4, 1)
             Graphique.DrawRectangle(Trait, x, y, Longueur.Width, Longueur.Height)
         End If
-        Graphique.DrawString(Texte, MaPolice, New SolidBrush(Couleur), x, y, Format)
+        If Vertical Then
+            ' libgdiplus draws nothing with DirectionVertical: the text is turned a quarter turn
+            ' clockwise instead, its top against the right side of the measured box.
+            Dim Etat As Drawing2D.GraphicsState = Graphique.Save()
+            Graphique.TranslateTransform(x + Longueur.Width, y)
+            Graphique.RotateTransform(90)
+            Graphique.DrawString(Texte, MaPolice, New SolidBrush(Couleur), 0, 0)
+            Graphique.Restore(Etat)
+        Else
+            Graphique.DrawString(Texte, MaPolice, New SolidBrush(Couleur), x, y, Format)
+        End If
         If Impression Then Graphique.PageUnit = GraphicsUnit.Millimeter
         ' Only the last label drawn is kept here. Each call overwrites it.
         ModuleGlobal.Etiquette = New Rectangle(CType(x, Integer), CType(y, Integer), CType(Longueur.Width, Integer), CType(Longueur.Height, Integer))

@@ -3,7 +3,7 @@ Imports System.IO
 ''' <summary>
 ''' The rules the sheet's jobs rest on: SVG positions at a drawing scale, concentric and tangent
 ''' circles, where an edited line goes back, symbols linked to a circle, symbol picking at scale, the
-''' printed title block.
+''' printed title block, the number of a vertical dimension.
 ''' </summary>
 <Collection("Programme")>
 Public Class PlancheRèglesTests
@@ -148,5 +148,28 @@ Public Class PlancheRèglesTests
         ' The scale and the title are written in the band, nothing above it.
         Assert.Contains(Enumerable.Range(Bande + 3, 20), Function(y) Noir(100, y) Or Noir(700, y))
         Assert.DoesNotContain(Enumerable.Range(5, Bande - 10), Function(y) Enumerable.Range(5, 750).Any(Function(x) Noir(x, y)))
+    End Sub
+
+    <Fact>
+    Public Sub LeNombreDUneCoteVerticaleEstEcritDansSonEtiquette()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Droite(P, 0, 0, 60, 30)
+        Bouton(P, P.BoutonCote)
+        Clic(P, 0, 0)
+        Clic(P, 60, 30)
+        Sur(Sub() P.MnuCoteVerticale.PerformClick())
+        Clic(P, 40, -30)
+        Touche(P, Keys.Enter)
+        Dim Image As New Bitmap(P.Dessin1.PictureBox1.Width, P.Dessin1.PictureBox1.Height)
+        Sur(Sub()
+                Dim g As Graphics = Graphics.FromImage(Image)
+                g.Clear(Color.White)
+                Privé(P.Dessin1, "DessineCote", Géométrie(2), g)
+            End Sub)
+        ' The label's white box, where the number is written turned a quarter turn.
+        Dim Boîte As Rectangle = Etiquette
+        Assert.True(Boîte.Height > Boîte.Width)
+        Assert.Contains(Enumerable.Range(Boîte.Left, Boîte.Width), Function(x) Enumerable.Range(Boîte.Top, Boîte.Height).Any(Function(y) Image.GetPixel(x, y).GetBrightness < 0.5))
     End Sub
 End Class
