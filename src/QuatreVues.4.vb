@@ -94,7 +94,7 @@ Partial Public Class QuatreVues
         ElémentsCopiés = New CopieAcoller()
 
     End Sub
-    Public Sub Cadrage()
+    Public Sub Cadrage() Handles Me.Shown
 		Dim [Long] As Double
 		Dim Larg As Double
 		Dim EchX As Double
@@ -107,8 +107,8 @@ Partial Public Class QuatreVues
 		Dim S As Collection
 		
 		S = New Collection
-		' The window is maximised before ClientSize is read, so the layout below is sized for the
-		' maximised window.
+		' The window is maximised before ClientSize is read. Over a maximised sheet Mono applies that
+		' only after Load, so Cadrage also handles Shown to lay out again for the maximised window.
 		Me.WindowState = System.Windows.Forms.FormWindowState.Maximized
 		Haut = Me.ClientSize.Height - BarreOutils.Height
 		Larg1 = Me.ClientSize.Width

@@ -93,4 +93,21 @@ Public Class Espace3DTests
             End Sub)
         Assert.Equal(4, Peintes.Count)
     End Sub
+
+    <Fact>
+    Public Sub OuvertSurUnePlancheMaximiséeLesVuesRemplissentLaFenêtre()
+        ToutFermer()
+        NouvellePlanche()
+        Dim F As QuatreVues = Nothing
+        Sur(Sub()
+                Fmère.MnuFenêtreEspace3D.PerformClick()
+                F = Fmère.MdiChildren.OfType(Of QuatreVues).First
+            End Sub)
+        Dim Bords As New List(Of Integer)
+        Sur(Sub()
+                Application.DoEvents()
+                Bords.AddRange({F.VueG.Right - F.ClientSize.Width, F.VueD.Bottom - F.ClientSize.Height})
+            End Sub)
+        Assert.Equal({0, 0}, Bords)
+    End Sub
 End Class
