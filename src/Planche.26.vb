@@ -209,9 +209,10 @@ Partial Public Class Planche
     Private Sub MnuEditerPropriétés_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
     Handles MnuEditerPropriétés.Click
 
-        ' This click edits nothing. It switches Mode to "Propriétés" and attaches the selection
-        ' menu.
+        ' This click edits nothing. It switches Mode to "Propriétés", sets the kinds that may be
+        ' picked and attaches the selection menu, whose choice then narrows them.
         Mode = "Propriétés"
+        Entités = "Point Droite Courbe de Bézier Courbe MiCô Cercle Cote Texte Zone Symbole"
         Me.ContextMenu = Me.MenuSélectionner
         ' Chr(13) breaks the tooltip into lines.
         AfficheInfoBulle("PROPRITES D'UN ELEMENT GRAPHIQUE" & Chr(13) & _
@@ -223,8 +224,6 @@ Partial Public Class Planche
 
     Private Sub VoirPropriétés()
 
-        ' This is the list of entity kinds that may be picked for property editing.
-        Entités = "Point Droite Courbe de Bézier Courbe MiCô Cercle Cote Texte Zone Symbole"
         Dim Sélection As String = Entités
         ' Sélection is passed instead of Entités, so Entités keeps the filter list even if Repère
         ' rewrites its argument. The "Rien" test below reads Sélection after the call. Rep is used

@@ -213,9 +213,9 @@ Partial Public Class QuatreVues
                     Mobile(0, 0) = Z.X : Mobile(0, 1) = Z.Y : Mobile(0, 2) = Z.Z
                     Mobile(1, 0) = X.X : Mobile(1, 1) = X.Y : Mobile(1, 2) = X.Z
                     Mobile(2, 0) = Y.X : Mobile(2, 1) = Y.Y : Mobile(2, 2) = Y.Z
-                    C0.X = CourbeLT1.Points(Jp).X
-                    C0.Y = CourbeLT1.Points(Jp).Y
-                    C0.Z = CourbeLT1.Points(Jp).Z
+                    C0.X = CourbeLT1.Lieu(Jp).X
+                    C0.Y = CourbeLT1.Lieu(Jp).Y
+                    C0.Z = CourbeLT1.Lieu(Jp).Z
                     Dim Section = Monter(Surface0, Mobile, C0)
                     Surface1.Génératrices.Add(Section)
                 Next

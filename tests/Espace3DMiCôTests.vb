@@ -82,4 +82,27 @@ Public Class Espace3DMiCôTests
             End Sub)
         Assert.Equal({"Point3D", "Droite", "Plan", "Surface", "SurfaceBézier", "CourbeLT", "Cercle", "3", "5", CStr(Math.Round(30 / Math.Sqrt(2), 6)), "True", "True", "5", "7"}, Rendus)
     End Sub
+
+    <Fact>
+    Public Sub UneMoulureLeLongDUneCourbeMiCôPoseSesSectionsSurLesPointsDuLieu()
+        Dim F As QuatreVues = Ouvrir()
+        Dim Guide As CourbeLT = Courbe(New Coordonnées(0, 0, 0), New Coordonnées(20, 10, 0), New Coordonnées(40, 0, 0),
+                                       New Coordonnées(60, 10, 0), New Coordonnées(80, 0, 0))
+        Dim Origines As New List(Of Double), Lieu As New List(Of Double)
+        Sur(Sub()
+                Géométrie.Add(Guide)
+                Géométrie.Add(Ligne(0, 0, 0, 0, 0, 10))
+                Outil(F, 4)
+                F.MnuSurfaceMoulure.PerformClick()
+                ClicVue(F.VueD, 40, 0, 0)
+                ClicVue(F.VueF, 0, 0, 5)
+                For Each D As Droite In Éléments(Of Surface)().Single.Génératrices
+                    Origines.AddRange({Math.Round(D.Pt0.X, 3), Math.Round(D.Pt0.Y, 3), Math.Round(D.Pt0.Z, 3)})
+                Next
+            End Sub)
+        For Each C As Coordonnées In Guide.Lieu
+            Lieu.AddRange({Math.Round(C.X, 3), Math.Round(C.Y, 3), Math.Round(C.Z, 3)})
+        Next
+        Assert.Equal(Lieu, Origines)
+    End Sub
 End Class

@@ -234,4 +234,19 @@ Public Class PlancheTravauxSuiteTests
         Assert.Equal(2, Compte(Of CourbeLT)())
         Assert.Equal(C.Points.Count, Compte(Of Point3D)())
     End Sub
+
+    <Fact>
+    Public Sub PropriétésAvecLeFiltreCercleOuvreLeCercleEtNonLaDroiteVoisine()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Droite(P, -100, 0, 100, 0)
+        Cercle(P, 50, 12, 10)
+        Dim Ouverts As New List(Of String)
+        Menu(P.MnuEditer, P.MnuEditerPropriétés)
+        Menu(P.MenuSélectionner, P.MnuSélectionnerCercles)
+        ' Nearer the line than the circle, then on the line alone.
+        Clic(P, 50, 1, Sub(f) Ouverts.Add(CType(f, FeuillePropriétés).Objet.GetType.Name))
+        Clic(P, -50, 0, Sub(f) Ouverts.Add(CType(f, FeuillePropriétés).Objet.GetType.Name))
+        Assert.Equal({"Cercle"}, Ouverts)
+    End Sub
 End Class
