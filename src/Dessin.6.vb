@@ -428,10 +428,16 @@ Partial Public Class Dessin
     End Sub
 
     ''' <summary>
-    ''' Taking focus on hover lets key and wheel events reach the picture box without a click.
+    ''' Taking focus on hover lets key and wheel events reach the picture box without a click. A
+    ''' move takes it back after a dialog, which leaves it elsewhere under Mono.
     ''' </summary>
-    Private Sub PictureBox1_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.MouseEnter
+    Private Sub PictureBox1_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.MouseEnter, PictureBox1.MouseMove
         PictureBox1.Focus()
+    End Sub
+
+    Private Sub PictureBox1_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles PictureBox1.PreviewKeyDown
+        ' The arrows are input keys, not focus moves, so they reach the sheet's KeyDown.
+        If e.KeyCode >= Keys.Left And e.KeyCode <= Keys.Down Then e.IsInputKey = True
     End Sub
 
     

@@ -180,6 +180,8 @@ Public Class Vue
             Hdown = e.X
             Vdown = e.Y
         End If
+        ' A modal dialog opened by the click leaves the focus elsewhere under Mono.
+        PictureBox1.Focus()
     End Sub
 
     Private Sub PictureBox1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseMove
@@ -741,10 +743,15 @@ Public Class Vue
         RaiseEvent Stopée()
     End Sub
 
-    Private Sub PictureBox1_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.MouseEnter
-        ' Wheel input goes to the focused control, so focus is taken as soon as the pointer
-        ' enters.
+    Private Sub PictureBox1_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.MouseEnter, PictureBox1.MouseMove
+        ' Wheel and key input go to the focused control, so focus is taken as soon as the pointer
+        ' enters or moves (a dialog leaves it elsewhere under Mono).
         PictureBox1.Focus()
+    End Sub
+
+    Private Sub PictureBox1_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles PictureBox1.PreviewKeyDown
+        ' The arrows are input keys, not focus moves, so they reach the window's KeyDown.
+        If e.KeyCode >= Keys.Left And e.KeyCode <= Keys.Down Then e.IsInputKey = True
     End Sub
 
     Private Sub PictureBox1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.Click

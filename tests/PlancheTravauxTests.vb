@@ -108,6 +108,37 @@ Public Class PlancheTravauxTests
         Assert.Equal(1, Géométrie.Count)
     End Sub
 
+    <Fact>
+    Public Sub LaFlècheDroiteDuClavierDécaleLaPlanche()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Dim Ecran As Point
+        Dim dH As Double
+        Sur(Sub()
+                Ecran = P.Dessin1.PointToScreen(New Point(P.Dessin1.Width \ 2, P.Dessin1.Height \ 2))
+                dH = P.Dessin1.dH
+            End Sub)
+        ' A real key press, which Mono passes through the focused picture box's key path.
+        Process.Start("xdotool", $"mousemove {Ecran.X} {Ecran.Y} click 1 sleep 0.5 key Right sleep 0.5").WaitForExit()
+        Assert.Equal(dH + 10, P.Dessin1.dH)
+    End Sub
+
+    <Fact>
+    Public Sub AprèsUnDialogueUnMouvementDeLaSourisRendLeClavierALaPlanche()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Droite(P, 0, 0, 100, 0)
+        Sur(Sub() P.MnuModifierEditer.PerformClick())
+        Clic(P, 50, 0)
+        Dim Ecran As Point
+        Sur(Sub() Ecran = P.Dessin1.PointToScreen(New Point(P.Dessin1.Width \ 2, P.Dessin1.Height \ 2)))
+        Process.Start("xdotool", $"mousemove {Ecran.X} {Ecran.Y} sleep 0.5").WaitForExit()
+        ' The pointer rests on the drawing while the Longueur editor is open, then moves a little.
+        Dialogue(Sub() P.MnuModifDroiteLongueur.PerformClick(), Sub(f) CallByName(f, "Nombre", CallType.Let, 50))
+        Process.Start("xdotool", "mousemove_relative 5 5 sleep 0.5 key Escape sleep 0.5").WaitForExit()
+        Assert.Equal("Editer", Mode)
+    End Sub
+
     Private Function Saisie(f As Control) As TextBox
         For Each c As Control In f.Controls
             If TypeOf c Is TextBox Then Return c
