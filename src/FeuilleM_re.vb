@@ -72,4 +72,14 @@ Partial Public Class FeuilleMère
         MyBase.Dispose(disposing)
     End Sub
 
+    ''' <summary>
+    ''' The menu shown for every child window belongs to this form, which holds the mouse capture
+    ''' while one of its lists is open. Under Mono an Escape closes that list and then goes on to
+    ''' the child's KeyDown, so it stops here.
+    ''' </summary>
+    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
+        Dim ListeOuverte As Boolean = Capture
+        Return MyBase.ProcessCmdKey(msg, keyData) Or (ListeOuverte And keyData = Keys.Escape)
+    End Function
+
 End Class

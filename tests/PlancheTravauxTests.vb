@@ -1,3 +1,5 @@
+Imports System.Reflection
+
 ''' <summary>
 ''' The sheet's jobs, each run once from its button or menu on a drawing made for it.
 ''' </summary>
@@ -99,16 +101,6 @@ Public Class PlancheTravauxTests
     End Sub
 
     <Fact>
-    Public Sub EchapAnnuleLeDernierTracé()
-        ToutFermer()
-        Dim P As Planche = NouvellePlanche()
-        Droite(P, 0, 0, 100, 0)
-        Droite(P, 0, 50, 100, 50)
-        Touche(P, Keys.Escape)
-        Assert.Equal(1, Géométrie.Count)
-    End Sub
-
-    <Fact>
     Public Sub LaFlècheDroiteDuClavierDécaleLaPlanche()
         ToutFermer()
         Dim P As Planche = NouvellePlanche()
@@ -121,6 +113,29 @@ Public Class PlancheTravauxTests
         ' A real key press, which Mono passes through the focused picture box's key path.
         Process.Start("xdotool", $"mousemove {Ecran.X} {Ecran.Y} click 1 sleep 0.5 key Right sleep 0.5").WaitForExit()
         Assert.Equal(dH + 10, P.Dessin1.dH)
+    End Sub
+
+    <Fact>
+    Public Sub EchapAnnuleLeDernierTracéSaufQuandIlFermeUnMenu()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Droite(P, 0, 0, 100, 0)
+        Droite(P, 0, 50, 100, 50)
+        Dim Dessin, Titre As Point
+        Sur(Sub()
+                ' The title of Figures in the menu bar the main window shows, placed by Mono.
+                Dim Interne As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+                Dim Barre As MainMenu = Fmère.GetType.GetProperty("ActiveMenu", Interne).GetValue(Fmère)
+                Dim Figures As MenuItem = Barre.MenuItems.Cast(Of MenuItem).Single(Function(m) m.Text = P.MnuFigure.Text)
+                Dim X As Integer = GetType(MenuItem).GetProperty("X", Interne).GetValue(Figures) + GetType(MenuItem).GetProperty("Width", Interne).GetValue(Figures) \ 2
+                Titre = Fmère.PointToScreen(New Point(X, -SystemInformation.MenuHeight \ 2))
+                Dessin = P.Dessin1.PointToScreen(New Point(P.Dessin1.Width \ 2, P.Dessin1.Height \ 2))
+            End Sub)
+        ' Real keys: an Escape with the list of Figures open only closes it, the next one undoes.
+        Process.Start("xdotool", $"mousemove {Dessin.X} {Dessin.Y} sleep 0.3 mousemove {Titre.X} {Titre.Y} click 1 sleep 0.5 key Escape sleep 0.5").WaitForExit()
+        Assert.Equal(2, Géométrie.Count)
+        Process.Start("xdotool", $"mousemove {Dessin.X} {Dessin.Y} sleep 0.3 key Escape sleep 0.5").WaitForExit()
+        Assert.Equal(1, Géométrie.Count)
     End Sub
 
     <Fact>
