@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' Under Mono a maximized child window shows a copy of the menus: what a Select handler sets on
 ''' its own items must reach the menu shown, opened here as the menu bar opens it.
@@ -14,8 +12,7 @@ Public Class MenuMontréTests
         Dim Copie As MenuItem = Nothing
         Sur(Sub()
                 Application.DoEvents()
-                Dim Barre As MainMenu = Fmère.GetType.GetProperty("ActiveMenu", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Fmère)
-                Copie = Barre.MenuItems.Cast(Of MenuItem).Single(Function(m) m.Text = Original.Text)
+                Copie = CopieMontrée(Original)
                 Copie.PerformSelect()
             End Sub)
         Return Copie

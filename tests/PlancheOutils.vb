@@ -16,6 +16,14 @@ Friend Module PlancheOutils
         Return P
     End Function
 
+    ''' <summary>
+    ''' The copy of a child's menu in the menu bar the main window shows. Call it on the program's thread.
+    ''' </summary>
+    Public Function CopieMontrée(Original As MenuItem) As MenuItem
+        Dim Barre As MainMenu = Fmère.GetType.GetProperty("ActiveMenu", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Fmère)
+        Return Barre.MenuItems.Cast(Of MenuItem).Single(Function(m) m.Text = Original.Text)
+    End Function
+
     Public Sub Privé(Objet As Object, Nom As String, ParamArray Arguments() As Object)
         Objet.GetType.GetMethod(Nom, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Objet, Arguments)
     End Sub

@@ -125,8 +125,7 @@ Public Class PlancheTravauxTests
         Sur(Sub()
                 ' The title of Figures in the menu bar the main window shows, placed by Mono.
                 Dim Interne As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
-                Dim Barre As MainMenu = Fmère.GetType.GetProperty("ActiveMenu", Interne).GetValue(Fmère)
-                Dim Figures As MenuItem = Barre.MenuItems.Cast(Of MenuItem).Single(Function(m) m.Text = P.MnuFigure.Text)
+                Dim Figures As MenuItem = CopieMontrée(P.MnuFigure)
                 Dim X As Integer = GetType(MenuItem).GetProperty("X", Interne).GetValue(Figures) + GetType(MenuItem).GetProperty("Width", Interne).GetValue(Figures) \ 2
                 Titre = Fmère.PointToScreen(New Point(X, -SystemInformation.MenuHeight \ 2))
                 Dessin = P.Dessin1.PointToScreen(New Point(P.Dessin1.Width \ 2, P.Dessin1.Height \ 2))
