@@ -200,6 +200,8 @@ Partial Public Class Dessin
 
         Next q
 
+        Crayon.Dispose()
+        Pinceau.Dispose()
     End Sub
 #Region "Impression"
 
