@@ -53,7 +53,7 @@ Partial Public Class Dessin
         ' Voir3D, and it is then drawn grey and dotted at width Zoom.
         If Math.Abs(Pt0.Z - Profondeur) > 0.000001 Or Math.Abs(Pt1.Z - Profondeur) > 0.000001 Then
             DessineDroite = False
-            If Graphique.PageUnit = GraphicsUnit.Millimeter Or Not Voir3D Then Exit Function
+            If Graphique.PageUnit = GraphicsUnit.Millimeter Or Not Voir3D Then Pinceau.Dispose() : Exit Function
             Pinceau.Color = CouleurEffacé
             Pinceau.Width = Zoom
             Dim Style(1) As Single
@@ -68,11 +68,11 @@ Partial Public Class Dessin
         ' VoirEffacés.
         If Drt.Visible = False Then
             DessineDroite = False
-            If Graphique.PageUnit = GraphicsUnit.Millimeter Then Exit Function
+            If Graphique.PageUnit = GraphicsUnit.Millimeter Then Pinceau.Dispose() : Exit Function
             If VoirEffacés Then
                 Pinceau.Color = CouleurEffacé
             Else
-                Exit Function
+                Pinceau.Dispose() : Exit Function
             End If
         End If
 
@@ -149,18 +149,18 @@ Partial Public Class Dessin
         ' A point off the plane is greyed but keeps its solid cross.
         If Math.Abs(Pt0.Z - Profondeur) > 0.000001 Then
             DessinePoint = False
-            If Graphique.PageUnit = GraphicsUnit.Millimeter Or Not Voir3D Then Exit Function
+            If Graphique.PageUnit = GraphicsUnit.Millimeter Or Not Voir3D Then Pinceau.Dispose() : Exit Function
             Pinceau.Color = CouleurEffacé
         Else
             DessinePoint = True
         End If
         If Pt.Visible = False Then
             DessinePoint = False
-            If Graphique.PageUnit = GraphicsUnit.Millimeter Then Exit Function
+            If Graphique.PageUnit = GraphicsUnit.Millimeter Then Pinceau.Dispose() : Exit Function
             If VoirEffacés Then
                 Pinceau.Color = CouleurEffacé
             Else
-                Exit Function
+                Pinceau.Dispose() : Exit Function
             End If
         End If
 
@@ -206,17 +206,21 @@ Partial Public Class Dessin
 
         If Bzr.Visible = False Then
             DessineCourbeBézier = False
-            If graphique.PageUnit = GraphicsUnit.Millimeter Then Exit Function
+            If graphique.PageUnit = GraphicsUnit.Millimeter Then Pinceau.Dispose() : Exit Function
             If VoirEffacés Then
                 Pinceau.Color = CouleurEffacé
             Else
-                Exit Function
+                Pinceau.Dispose() : Exit Function
             End If
         End If
 
-        ' Unlike lines and interpolated curves, the width is rounded to whole units even on a
-        ' millimetre page.
-        Pinceau.Width = CType(Bzr.Largeur * 0.1 * Zoom * EchEcran, Long)
+        ' As for lines, the width keeps its fraction on a millimetre page and is rounded to whole
+        ' units on screen.
+        If graphique.PageUnit = GraphicsUnit.Millimeter Then
+            Pinceau.Width = Bzr.Largeur * 0.1 * Zoom * EchEcran
+        Else
+            Pinceau.Width = CType(Bzr.Largeur * 0.1 * Zoom * EchEcran, Long)
+        End If
 
         If Bzr.Style Is Nothing Then
             Pinceau.DashStyle = DashStyle.Solid
@@ -242,7 +246,7 @@ Partial Public Class Dessin
             ' page, or when Voir3D is off, the first such sample ends the drawing.
             If Math.Abs(Pt0.Z - Profondeur) > 0.000001 Then
                 DessineCourbeBézier = False
-                If graphique.PageUnit = GraphicsUnit.Millimeter Or Not Voir3D Then Exit Function
+                If graphique.PageUnit = GraphicsUnit.Millimeter Or Not Voir3D Then Pinceau.Dispose() : Exit Function
                 Pinceau.Color = CouleurEffacé
                 Pinceau.Width = Zoom
                 Dim Style(1) As Single
@@ -334,18 +338,18 @@ Partial Public Class Dessin
 
         Dim Tgt As New Droite, Pinceau As New Pen(CLT.Couleur)
         ' Curves with too few points or no tangents are skipped and return False.
-        If CLT.Lieu.Count < 2 Then Exit Function
-        If CLT.Tangentes0.Count = 0 Then Exit Function
-        If CLT.Tangentes1.Count = 0 Then Exit Function
-        If CLT.Points.Count < 2 Then Exit Function
+        If CLT.Lieu.Count < 2 Then Pinceau.Dispose() : Exit Function
+        If CLT.Tangentes0.Count = 0 Then Pinceau.Dispose() : Exit Function
+        If CLT.Tangentes1.Count = 0 Then Pinceau.Dispose() : Exit Function
+        If CLT.Points.Count < 2 Then Pinceau.Dispose() : Exit Function
 
         If CLT.Visible = False Then
             dessineCourbeLT = False
-            If graphique.PageUnit = GraphicsUnit.Millimeter Then Exit Function
+            If graphique.PageUnit = GraphicsUnit.Millimeter Then Pinceau.Dispose() : Exit Function
             If VoirEffacés Then
                 Pinceau.Color = CouleurEffacé
             Else
-                Exit Function
+                Pinceau.Dispose() : Exit Function
             End If
         End If
 
@@ -373,7 +377,7 @@ Partial Public Class Dessin
             PtL = Déplace(CType(CLT.Points.Item(k + 1), Coordonnées), Matrice)
             If Math.Abs(PtL.Z - Profondeur) > 0.000001 Then
                 dessineCourbeLT = False
-                If graphique.PageUnit = GraphicsUnit.Millimeter Or Not Voir3D Then Exit Function
+                If graphique.PageUnit = GraphicsUnit.Millimeter Or Not Voir3D Then Pinceau.Dispose() : Exit Function
                 Pinceau.Color = CouleurEffacé
                 Pinceau.Width = Zoom
                 Dim Style(1) As Single
