@@ -157,8 +157,8 @@ Partial Public Class Dessin
         If Crc.Visible = False Then
             PlanParallèle = False
         End If
-        crayon.Dispose()
 sortie1:
+        crayon.Dispose()
         Return PlanParallèle
     End Function
 
@@ -210,8 +210,8 @@ sortie1:
                 PlanParallèle = False
                 If Voir3D = True Then
                     CrcTri.Valider(36)
-                    If Crc.Points.Count < 2 Then GoTo sortie1
-                    ReDim a(0 To Crc.Points.Count - 1)
+                    If CrcTri.Points.Count < 2 Then GoTo sortie1
+                    ReDim a(0 To CrcTri.Points.Count - 1)
                     Dim jj As Integer
                     For jj = 0 To UBound(a)
                         b1 = CSng((H0 + dH + CrcTri.Points(jj + 1).X * RapportGlobal))
@@ -336,8 +336,8 @@ sortie1:
         If Crc.Visible = False Then
             PlanParallèle = False
         End If
-        crayon.Dispose()
 sortie1:
+        crayon.Dispose()
         Return PlanParallèle
     End Function
 
