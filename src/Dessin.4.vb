@@ -34,7 +34,7 @@ Partial Public Class Dessin
                     Else
                         P1 = New PointF(D.Pt0.X * RapportGlobal + H0 + dH, V0 - (D.Pt0.Y * RapportGlobal + dV))
                         P0 = New PointF(D.Pt1.X * RapportGlobal + H0 + dH, V0 - (D.Pt1.Y * RapportGlobal + dV))
-                        Pt0 = New ModuleGéométrie.Point3D(D.Pt1)
+                        Pt0 = New ModuleGéométrie.Point3D(D.Pt0)
                     End If
                     chemin.AddLine(P0, P1)
                 Case "Vallevo.ModuleGéométrie+Cercle"
@@ -54,7 +54,7 @@ Partial Public Class Dessin
                             P1 = New PointF(C.Points(i - 1).X * RapportGlobal + H0 + dH, V0 - (C.Points(i - 1).Y * RapportGlobal + dV))
                             chemin.AddLine(P0, P1)
                         Next
-                        Pt0 = New ModuleGéométrie.Point3D(C.Points(C.Points.Count))
+                        Pt0 = New ModuleGéométrie.Point3D(C.Points(1))
                     End If
                 Case "Vallevo.ModuleGéométrie+Bézier"
                     Dim Z As ModuleGéométrie.Bézier = ModuleGéométrie.Monter(gnr, Matrice, Nothing)
@@ -71,7 +71,7 @@ Partial Public Class Dessin
                             P1 = New PointF(Z.Lieu(i - 1).X * RapportGlobal + H0 + dH, V0 - (Z.Lieu(i - 1).Y * RapportGlobal + dV))
                             chemin.AddLine(P0, P1)
                         Next
-                        Pt0 = New ModuleGéométrie.Point3D(Z.Lieu(Z.Lieu.Count))
+                        Pt0 = New ModuleGéométrie.Point3D(Z.Lieu(1))
                     End If
                 Case "Vallevo.ModuleGéométrie+CourbeLT"
                     Dim LT As ModuleGéométrie.CourbeLT = ModuleGéométrie.Monter(gnr, Matrice, Nothing)
@@ -88,7 +88,7 @@ Partial Public Class Dessin
                             P1 = New PointF(LT.Points(i - 1).X * RapportGlobal + H0 + dH, V0 - (LT.Points(i - 1).Y * RapportGlobal + dV))
                             chemin.AddLine(P0, P1)
                         Next
-                        Pt0 = New ModuleGéométrie.Point3D(LT.Points(LT.Points.Count))
+                        Pt0 = New ModuleGéométrie.Point3D(LT.Points(1))
                     End If
             End Select
         Next
@@ -100,9 +100,12 @@ Partial Public Class Dessin
             Dim P As New Pen(Color.Red)
             P.Width = 2
             Graphique.DrawPath(P, chemin)
+            P.Dispose()
         Else
             Graphique.FillPath(B, chemin)
         End If
+        B.Dispose()
+        chemin.Dispose()
     End Sub
     Private Sub DessineZone2D(ByVal Zn As ModuleGéométrie.Zone, ByVal Graphique As Graphics, Optional ByVal Indice As Integer = 0, Optional ByVal Sélection As Boolean = False)
         ' A missing or empty contour draws nothing and cannot be hit.
@@ -125,9 +128,12 @@ Partial Public Class Dessin
             Dim P As New Pen(Color.Red)
             P.Width = 2
             Graphique.DrawPath(P, chemin)
+            P.Dispose()
         Else
             Graphique.FillPath(B, chemin)
         End If
+        B.Dispose()
+        chemin.Dispose()
     End Sub
     Private Sub DessineLieu2D(ByVal Lieu As Collection, ByVal Graphique As Graphics, ByVal Stylo As Pen)
         ' Fewer than two points returns early without disposing Stylo.
