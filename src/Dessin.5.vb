@@ -41,7 +41,7 @@ Partial Public Class Dessin
                     Else
                         P2 = New PointF(CSng(H0 + dH + Dr.Pt0.X * RapportGlobal), CSng(V0 - Dr.Pt0.Y * RapportGlobal - dV))
                         P1 = New PointF(CSng(H0 + dH + Dr.Pt1.X * RapportGlobal), CSng(V0 - Dr.Pt1.Y * RapportGlobal - dV))
-                        Dernier = New Point3D(Dr.Pt1)
+                        Dernier = New Point3D(Dr.Pt0)
                     End If
                     ' Each added line is joined to the previous end of the open figure, so gaps
                     ' between pieces become straight edges.
@@ -64,7 +64,7 @@ Partial Public Class Dessin
                             P2 = New PointF(CSng(H0 + dH + Ce.Points(i - 1).X * RapportGlobal), CSng(V0 - Ce.Points(i - 1).Y * RapportGlobal - dV))
                             Chemin.AddLine(P1, P2)
                         Next
-                        Dernier = New Point3D(CType(Ce.Points(Ce.Points.Count), Coordonnées))
+                        Dernier = New Point3D(CType(Ce.Points(1), Coordonnées))
                     End If
 
                 Case "Vallevo.ModuleGéométrie+Bézier"
@@ -82,7 +82,7 @@ Partial Public Class Dessin
                             P2 = New PointF(CSng(H0 + dH + Bz.Lieu(i - 1).X * RapportGlobal), CSng(V0 - Bz.Lieu(i - 1).Y * RapportGlobal - dV))
                             Chemin.AddLine(P1, P2)
                         Next
-                        Dernier = New Point3D(CType(Bz.Lieu(Bz.Lieu.Count), Coordonnées))
+                        Dernier = New Point3D(CType(Bz.Lieu(1), Coordonnées))
                     End If
 
                 Case "Vallevo.ModuleGéométrie+CourbeLT"
@@ -100,13 +100,15 @@ Partial Public Class Dessin
                             P2 = New PointF(CSng(H0 + dH + Cb.Points(i - 1).X * RapportGlobal), CSng(V0 - Cb.Points(i - 1).Y * RapportGlobal - dV))
                             Chemin.AddLine(P1, P2)
                         Next
-                        Dernier = New Point3D(CType(Cb.Points(Cb.Points.Count), Coordonnées))
+                        Dernier = New Point3D(CType(Cb.Points(1), Coordonnées))
                     End If
             End Select
         Next
 
         ' FillPath closes the open figure and uses the path's default alternate fill mode.
         Graphique.FillPath(Pinceau, Chemin)
+        Chemin.Dispose()
+        Pinceau.Dispose()
     End Sub
 
 End Class
