@@ -13,6 +13,7 @@ Partial Public Class Dessin
 
 
         Dim PenDessin As Pen = New Pen(Color.Black)
+        Try
         If Not Smb.Couleur.Equals(Color.Empty) Then PenDessin.Color = Smb.Couleur
         If Sélection Then
             PenDessin.Color = Color.Red
@@ -413,6 +414,9 @@ Partial Public Class Dessin
                 Call DessineTexte(ecr2.Chaine, "", ecr2.Position, ecr2.Police, Graphique, ecr2.Couleur, ecr2.Alignement, False, False)
             End If
         Next
+        Finally
+            PenDessin.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
