@@ -81,6 +81,7 @@ Partial Public Class Dessin
         Dim Format As System.Drawing.StringFormat
         Format = New StringFormat
         If Vertical Then
+            Format.Dispose()
             Format = New StringFormat(System.Drawing.StringFormatFlags.DirectionVertical)
         End If
         '' =======================================================================
@@ -131,18 +132,24 @@ Partial Public Class Dessin
             Dim Trait As New System.Drawing.Pen(Couleur)
             Trait.Width = 0.2 * Zoom * EchEcran * If(Impression, 72 / 25.4, 1)
             Graphique.DrawRectangle(Trait, x, y, Longueur.Width, Longueur.Height)
+            Trait.Dispose()
         End If
+        Dim Pinceau As New SolidBrush(Couleur)
         If Vertical Then
             ' libgdiplus draws nothing with DirectionVertical: the text is turned a quarter turn
             ' clockwise instead, its top against the right side of the measured box.
             Dim Etat As Drawing2D.GraphicsState = Graphique.Save()
             Graphique.TranslateTransform(x + Longueur.Width, y)
             Graphique.RotateTransform(90)
-            Graphique.DrawString(Texte, MaPolice, New SolidBrush(Couleur), 0, 0)
+            Graphique.DrawString(Texte, MaPolice, Pinceau, 0, 0)
             Graphique.Restore(Etat)
         Else
-            Graphique.DrawString(Texte, MaPolice, New SolidBrush(Couleur), x, y, Format)
+            Graphique.DrawString(Texte, MaPolice, Pinceau, x, y, Format)
         End If
+        Pinceau.Dispose()
+        Format.Dispose()
+        Contour.Dispose()
+        MaPolice.Dispose()
         If Impression Then Graphique.PageUnit = GraphicsUnit.Millimeter
         ' Only the last label drawn is kept here. Each call overwrites it.
         ModuleGlobal.Etiquette = New Rectangle(CType(x, Integer), CType(y, Integer), CType(Longueur.Width, Integer), CType(Longueur.Height, Integer))
@@ -231,6 +238,7 @@ Partial Public Class Dessin
             Drt1.Pt1.X = Drt1.Pt0.X - (v.Y + (v.X / 4)) : Drt1.Pt1.Y = Drt1.Pt0.Y + v.X - (v.Y / 4)
             DessineSegment(Drt1, Graphique, Flèche)
         End If
+        Flèche.Dispose()
     End Sub
     Private Sub DessineRéférence(ByVal Support As ModuleGéométrie.Droite, ByVal Graphique As Drawing.Graphics, ByVal Couleur As Drawing.Color, ByVal Tdf As Byte)
         '' Dessine une croix au milieu de l'arête
@@ -270,6 +278,8 @@ Partial Public Class Dessin
             ModuleGlobal.LargeurImprimante = CDbl(PrintDocument1.DefaultPageSettings.PaperSize.Width) * 25.4 / 100 '' Donne un résultat en mm
             ModuleGlobal.HauteurImprimante = CDbl(PrintDocument1.DefaultPageSettings.PaperSize.Height) * 25.4 / 100 '' Donne un résultat en mm
 
+            Dim ZoomEcran As Double = Zoom, dHEcran As Double = dH, dVEcran As Double = dV, RapportEcran As Double = RapportGlobal
+            Dim EchEcranSauvé As Double = EchEcran, H0Ecran As Double = H0, V0Ecran As Double = V0
             ' With EchEcran = 1, drawing units map straight to paper units while printing.
             RapportGlobal = EchDessin
             '' Initialisation du positionnement de la page
@@ -326,14 +336,15 @@ Partial Public Class Dessin
                 Next
             End If
             '' Retour aux paramètres d'écran
-            EchEcran = PictureBox1.Height / HauteurPapier
-            H0 = CentrageH * EchEcran : V0 = CentrageV * EchEcran
+            EchEcran = EchEcranSauvé
+            Zoom = ZoomEcran : dH = dHEcran : dV = dVEcran
+            H0 = H0Ecran : V0 = V0Ecran
             Dim g As Drawing.Graphics
             g = PictureBox1.CreateGraphics()
             ' Millimetres per screen pixel, for example about 0.2646 at 96 dpi.
             FacteurEcran = 25.4 / g.DpiX
             g.Dispose()
-            RapportGlobal = EchDessin * EchEcran
+            RapportGlobal = RapportEcran
         End If
     End Sub
 End Class
