@@ -92,6 +92,7 @@ Partial Public Class Dessin
         Dim NbCar, NbLignes As Single
         Dim Pen As New Pen(ModuleGlobal.CouleurRéférentiels)
         Dim Brosse As New SolidBrush(Color.White)
+        Dim BrosseTexte As New SolidBrush(ModuleGlobal.CouleurRéférentiels)
         Dim Xc, Yc, H, V As Single
         Dim Rapp As SizeF = New SizeF
         Dim Police As New Font("Arial", 8)
@@ -102,9 +103,11 @@ Partial Public Class Dessin
             If Grille.Count = 0 Then
                 Me.Grillager()
             End If
-            For Each Rep In Grille
-                Me.DessineSegment(Rep, e.Graphics, New Pen(ModuleGlobal.CouleurLigneRappel))
-            Next
+            Using PenGrille As New Pen(ModuleGlobal.CouleurLigneRappel)
+                For Each Rep In Grille
+                    Me.DessineSegment(Rep, e.Graphics, PenGrille)
+                Next
+            End Using
         End If
 
         ' The axis origin is the drawing centre shifted by the pan.
@@ -112,19 +115,19 @@ Partial Public Class Dessin
         Yc = V0 - dV
         H = Xc + ModuleGéométrie.AxeX.X
         V = Yc
-        Rapp = e.Graphics.MeasureString("H", Police, New SizeF(500, 500), New StringFormat, NbCar, NbLignes)
+        Rapp = e.Graphics.MeasureString("H", Police, New SizeF(500, 500), StringFormat.GenericDefault, NbCar, NbLignes)
         e.Graphics.DrawLine(Pen, Xc, Yc, H, V)
         ' A white box behind each label keeps it readable over the grid and the axis.
         e.Graphics.FillRectangle(Brosse, H - Rapp.Width / 2, V - Rapp.Height / 2, Rapp.Width, Rapp.Height)
-        e.Graphics.DrawString("H", Police, New SolidBrush(ModuleGlobal.CouleurRéférentiels), H - Rapp.Width / 2, V - Rapp.Height / 2)
+        e.Graphics.DrawString("H", Police, BrosseTexte, H - Rapp.Width / 2, V - Rapp.Height / 2)
 
         H = Xc
         ' Subtracted so the V axis is drawn upwards on screen.
         V = Yc - ModuleGéométrie.AxeY.Y
-        Rapp = e.Graphics.MeasureString("V", Police, New SizeF(500, 500), New StringFormat, NbCar, NbLignes)
+        Rapp = e.Graphics.MeasureString("V", Police, New SizeF(500, 500), StringFormat.GenericDefault, NbCar, NbLignes)
         e.Graphics.DrawLine(Pen, Xc, Yc, H, V)
         e.Graphics.FillRectangle(Brosse, H - Rapp.Width / 2, V - Rapp.Height / 2, Rapp.Width, Rapp.Height)
-        e.Graphics.DrawString("V", Police, New SolidBrush(ModuleGlobal.CouleurRéférentiels), H - Rapp.Width / 2, V - Rapp.Height / 2)
+        e.Graphics.DrawString("V", Police, BrosseTexte, H - Rapp.Width / 2, V - Rapp.Height / 2)
 
         Me.DessineTout(e.Graphics)
 
@@ -173,6 +176,10 @@ Partial Public Class Dessin
             End Select
         Next
 
+        Pen.Dispose()
+        Brosse.Dispose()
+        BrosseTexte.Dispose()
+        Police.Dispose()
     End Sub
 
     ''' <summary>
@@ -285,6 +292,7 @@ Partial Public Class Dessin
 
                 GraphRectangle.DrawRectangle(PenRectangle, Rect)
                 GraphRectangle.Dispose()
+                PenRectangle.Dispose()
             Else
                 H = (e.X - (H0 + dH)) / RapportGlobal
                 V = (V0 - (e.Y + dV)) / RapportGlobal
