@@ -24,8 +24,8 @@ Public Class EditeurFormat
         If LargeurImprimante = 594 And HauteurImprimante = 840 Then CouleurFormat = "A1 "
         If LargeurImprimante = 1188 And HauteurImprimante = 840 Then CouleurFormat = "A0 "
         If LargeurImprimante = 840 And HauteurImprimante = 1188 Then CouleurFormat = "A0 "
-        If LargeurImprimante = 1680 And HauteurImprimante = 1188 Then CouleurFormat = "HF"
-        If LargeurImprimante = 1188 And HauteurImprimante = 1680 Then CouleurFormat = "HF"
+        If LargeurImprimante = 1680 And HauteurImprimante = 1188 Then CouleurFormat = "HF "
+        If LargeurImprimante = 1188 And HauteurImprimante = 1680 Then CouleurFormat = "HF "
 
         ' For example, a 210 by 297 printer shows "A4 210 x 297".
         Imprimante.Text = CouleurFormat + CStr(LargeurImprimante) + " x " + CStr(HauteurImprimante)
