@@ -78,6 +78,7 @@ Partial Public Class FeuilleMère
         ' A missing file does nothing and shows no message.
         If File.Exists(FichierDDT) Then
             FileOpen(numFichier, FichierDDT, OpenMode.Input)
+            Try
             Input(numFichier, ligne)
             If InStr(ligne, "MiCôSystème") > 0 Then
                 Input(numFichier, nbrA)
@@ -143,7 +144,9 @@ Partial Public Class FeuilleMère
                 ' Only a bad first line is reported; the file is still closed below.
                 MsgBox("Fichier didactique manquant", MsgBoxStyle.Information, "Erreur")
             End If
-            FileClose(numFichier)
+            Finally
+                FileClose(numFichier)
+            End Try
         End If
 
     End Sub
