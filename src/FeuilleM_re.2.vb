@@ -513,7 +513,7 @@ Partial Public Class FeuilleMère
         PetitPoucet()
         NuméroPlanche = 0
         Racine = "Nouveau"
-        Fichier = DernierChemin & Racine & ".cao"
+        Fichier = DernierChemin & "\" & Racine & ".cao"
         Me.Text = Racine
         Dim nouveauprojet As New FeuilleProjet
         nouveauprojet.ShowDialog()
