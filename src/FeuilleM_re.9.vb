@@ -382,9 +382,16 @@ L18:
             LireTraçabilité(ChmPath & "\Didact2D.ddt")
 
             FeuilleDessin.ProcédureDidactique()
-            ' After the tutorial, the most recent project is reopened. With no recent file, End
-            ' stops the program at once.
-            If FichiersRécents.Count = 0 Then End
+            ' After the tutorial, the most recent project is reopened. With no recent file, the
+            ' sheets are closed and the main window is left empty.
+            If FichiersRécents.Count = 0 Then
+                For Each f As Form In Me.MdiChildren
+                    f.Dispose()
+                    f.Close()
+                Next
+                Text = Appli
+                Exit Sub
+            End If
             Fichier = FichiersRécents(1)
             Lecture(Fichier)
         End If
