@@ -74,9 +74,9 @@ Public Class FeuilleProjet
             Unité1000.Checked = True
             TitreEspace.Text = " m "
         Else
+            mmUnité.Text = Caranum(Unité, "0.00")
             UnitéAutre.Checked = True
             mmUnité.Enabled = True
-            mmUnité.Text = Caranum(Unité, "0.00")
             TitreEspace.Text = " - "
         End If
     End Sub
@@ -108,7 +108,7 @@ Public Class FeuilleProjet
     Private Sub UnitéAutre_CheckedChanged(sender As Object, e As EventArgs) Handles UnitéAutre.CheckedChanged
         If UnitéAutre.Checked Then
             mmUnité.Enabled = True
-            OptionUnité = Numcara(mmUnité.Text)
+            If Numcara(mmUnité.Text) <> 0 Then OptionUnité = Numcara(mmUnité.Text)
             TitreEspace.Text = " - "
             TextBoxTaille.Text = Caranum(Taille / OptionUnité, "#.##")
         Else
@@ -119,7 +119,7 @@ Public Class FeuilleProjet
     Private Sub mmUnité_TextChanged(sender As Object, e As EventArgs) Handles mmUnité.TextChanged
         ' Modified is only true after typing, because setting Text in code clears it, so the value
         ' written on opening does not come back here.
-        If mmUnité.Modified Then
+        If mmUnité.Modified AndAlso Numcara(mmUnité.Text) <> 0 Then
             OptionUnité = Numcara(mmUnité.Text)
             TitreEspace.Text = " - "
             TextBoxTaille.Text = Caranum(Taille / OptionUnité, "#.##")
