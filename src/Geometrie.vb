@@ -65,6 +65,7 @@ ConstruireIsoparamétriqueV:
                 ' the Double quotient is rounded into the Integer: UBound 8 gives 4 generators,
                 ' and UBound 9 gives 4.5, which rounds to 4.
                 NbGén = UBound(Me.Trame) / 2
+                If NbGén < 2 Then NbGén = 2
 
 
                 'Déterminer l'intervalle d'interpolation pour avoir le nombre de génératrices = NbGén
