@@ -8,7 +8,7 @@ Partial Module ModuleGéométrie
 
     Public Function DistPicto(ByVal Pln As Plan,
                               ByVal Drt As Droite) As Double
-        Dim Res As Double
+        Dim Res As Double = 1000000
         Dim VDir As Vecteur = New Vecteur(Drt.Pt0, Drt.Pt1)
         Dim VNorm As Vecteur = New Vecteur(Pln.a, Pln.b, Pln.c)
         Dim ps As Double = ProdScal(VDir, VNorm)
@@ -83,7 +83,7 @@ Partial Module ModuleGéométrie
         Dim D0, D As Double
         Dim Pt As Coordonnées
         D0 = 1000000
-        If CLT.Points Is Nothing Then Exit Function
+        If CLT.Points Is Nothing Then Return D0
         For I = 1 To CLT.Points.Count - 1
             Sg.Pt0 = CLT.Points(I)
             Sg.Pt1 = CLT.Points(I + 1)
