@@ -113,8 +113,7 @@ Partial Module ModuleGéométrie
         Dim Drt As Droite = Int2Pln(Crc.Plan, Pln)
         Dim Δ As Double                         'Discriminant : b²/4-ac
 
-        ' When the two planes are parallel, Pt1 and Pt2 are left exactly as the caller passed
-        ' them.
+        ' When the two planes are parallel, Pt1 and Pt2 are hidden and keep their coordinates.
         If (Drt.Visible) Then
             'Droite verticale
             If Drt.Pt0.X = Drt.Pt1.X Then
@@ -190,6 +189,9 @@ Partial Module ModuleGéométrie
             Pt2.Visible = True
             ' On a tangent (Δ=0) Pt2 equals Pt1, so only Pt1 stays visible.
             If Δ = 0 Then Pt2.Visible = False
+        Else
+            Pt1.Visible = False
+            Pt2.Visible = False
         End If
     End Sub
     '______________________________________________________________________________________________________
