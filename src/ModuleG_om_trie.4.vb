@@ -168,7 +168,7 @@ Partial Module ModuleGéométrie
             D.Pt0 = Crb.Points(i) : D.Pt1 = Crb.Points(i + 1)
             Sol = IntersectDroiteCercle(D, Crcl, Où)
             U = D.UPoint(Sol)
-            If U >= 0 And U <= 1 Then
+            If U >= 0 And U <= 1 And Math.Abs(DistPP(Sol, Crcl.Centre.Coor) - Crcl.Rayon) < 0.001 * Crcl.Rayon Then
                 Dist = DistPP(Où, Sol)
                 If Dist < Dist0 Then Dist0 = Dist : Res = Sol
             End If
@@ -222,7 +222,7 @@ Partial Module ModuleGéométrie
             D.Pt0 = Bzr.Lieu(j) : D.Pt1 = Bzr.Lieu(j + 1)
             Sol = IntersectDroiteCercle(D, Crcl, où)
             U = D.UPoint(Sol)
-            If U >= 0 And U <= 1 Then
+            If U >= 0 And U <= 1 And Math.Abs(DistPP(Sol, Crcl.Centre.Coor) - Crcl.Rayon) < 0.001 * Crcl.Rayon Then
                 Dist = DistPP(où, Sol)
                 If Dist < Dist0 Then Dist0 = Dist : Res = Sol
             End If
@@ -308,6 +308,7 @@ Partial Module ModuleGéométrie
                 EntitésSélectionnées = New Collection
                 Feuille.Refresh()
                 ' On the second cancel, Coor is left unchanged and Cancel is returned.
+                Alpha1.Dispose()
                 GoTo fin
             End If
         End If
@@ -358,7 +359,7 @@ fin:
                     Coor.Z = Drt.Extrémité.Z + (Drt.Origine.Z - Drt.Extrémité.Z) * [Long] / Drt.Longueur
                 Else
                     EntitésSélectionnées.Remove(EntitésSélectionnées.Count())
-                    Feuille.Refresh() : GoTo fin
+                    Feuille.Refresh() : Longeur1.Dispose() : GoTo fin
                 End If
             End If
         Else
@@ -387,7 +388,7 @@ fin:
                     Coor.Z = Drt.Origine.Z + (Drt.Extrémité.Z - Drt.Origine.Z) * [Long] / Drt.Longueur
                 Else
                     EntitésSélectionnées.Remove(EntitésSélectionnées.Count())
-                    Feuille.Refresh() : GoTo fin
+                    Feuille.Refresh() : Longeur1.Dispose() : GoTo fin
                 End If
             End If
         End If
