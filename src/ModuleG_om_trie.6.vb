@@ -273,7 +273,7 @@ Partial Module ModuleGéométrie
             Vctx = New Vecteur(Me.Pt0.X, Me.Pt0.Y, Me.Pt0.Z)
             Vcd = ProdScal(Vctx, Vct2tV1)
             PourVct2 = ProdScal(Vct1, Vct2tV1)
-            Return (Vcd - Pln.D) / PourVct2
+            Return (Pln.D - Vcd) / PourVct2
          End Get
       End Property
 
