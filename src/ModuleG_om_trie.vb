@@ -11,7 +11,7 @@ Partial Module ModuleGéométrie
 
     Public Function Déplace(ByVal Position As Coordonnées, ByVal Matrice As Double(,), Optional ByVal Vecteur As Vecteur = Nothing) As Coordonnées
         'Déplacement d'un point avec changement du trièdre de référence
-        If Matrice Is Nothing Then Return Position
+        If Matrice Is Nothing Then Return New Coordonnées(Position.X + Vecteur.X, Position.Y + Vecteur.Y, Position.Z + Vecteur.Z)
         Dim Resultat As New Coordonnées
         ' The point is a row vector multiplied by the matrix, so X reads column 0. Example: rows
         ' (0,1,0), (-1,0,0), (0,0,1) send (1,0,0) to (0,1,0). The translation is added after the
