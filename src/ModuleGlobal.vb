@@ -180,9 +180,9 @@ Module ModuleGlobal
         Chaine = Chaine.Replace("(", "")
         Chaine = Chaine.Replace(")", "")
 
-        ' The first attempt turns dots into commas. If that text is not numeric in the current
-        ' culture, the second attempt turns commas into dots.
-        Chaine = Chaine.Replace(".", ",")
+        ' The first attempt turns dots and commas into the current culture's decimal separator. If
+        ' that text is not numeric in the current culture, the second attempt turns commas into dots.
+        Chaine = Chaine.Replace(".", ",").Replace(",", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         If IsNumeric(Chaine) Then
             Numcara = CDbl(Chaine)
         Else
