@@ -130,6 +130,7 @@ Partial Module ModuleGéométrie
             End If
             Me.HVA = Modèle.HVA
             Me.Orientation = Modèle.Orientation
+            Me.Position = Modèle.Position
             Me.Xmin = Modèle.Xmin
             Me.Xmax = Modèle.Xmax
             Me.Ymin = Modèle.Ymin
