@@ -31,7 +31,7 @@ Partial Public Class Planche
                 D0 = CType(Monter(D0, Dessin1.Matrice), Droite)
                 ' The line is projected if either end is off the depth. Both ends are then set,
                 ' not just the one that was off.
-                If Math.Abs(D0.Pt0.Z - Dessin1.Profondeur) > 0.0000001 Or Math.Abs(D0.Pt1.Z - Dessin1.Profondeur) > 0.000001 Then
+                If Math.Abs(D0.Pt0.Z - Dessin1.Profondeur) > 0.0000001 Or Math.Abs(D0.Pt1.Z - Dessin1.Profondeur) > 0.0000001 Then
                     D0.Pt0.Z = Dessin1.Profondeur
                     D0.Pt1.Z = Dessin1.Profondeur
                     D0 = CType(Démonter(D0, Dessin1.Matrice), Droite)
