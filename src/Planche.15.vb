@@ -326,6 +326,7 @@ Partial Public Class Planche
                     Elément1 = New Object
                     Elément2 = New Object
                     Sauf = New Collection
+                    E.Dispose()
                     Exit Sub
                 Else
                     '
@@ -336,6 +337,7 @@ Partial Public Class Planche
                     Sauf = New Collection
                     EntitésSélectionnées = New Collection
                     Refresh()
+                    E.Dispose()
                     Exit Sub
                 End If
             End If
