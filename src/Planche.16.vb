@@ -87,6 +87,7 @@ Partial Public Class Planche
                         If Déplacements.Count > 0 Then Déplacement1 = Déplacements.Item(Déplacements.Count)
                         EntitésSélectionnées = New Collection
                         Dessin1.Refresh()
+                        .Dispose()
                     End If
                     Point1 = Nothing
                     Point2 = Nothing
@@ -314,11 +315,13 @@ Partial Public Class Planche
             ' For a homothety of ratio k and centre c, x' = k·x + (1 − k)·c, so the stored vector
             ' V is (1 − k)·c. The inverse has ratio 1/k and vector (1 − 1/k)·c = (1 − 1/k)·V/(1 −
             ' k). Example: k = 2 and c = (3,0,0) give V = (−3,0,0), and the inverse is 0.5·x +
-            ' 1.5, which still fixes x = 3. A Coef of 0 or 1 yields NaN or infinity here rather
-            ' than an exception.
-            VectInverse.X = (1 - 1 / Coef) * VectInverse.X / (1 - Coef)
-            VectInverse.Y = (1 - 1 / Coef) * VectInverse.Y / (1 - Coef)
-            VectInverse.Z = (1 - 1 / Coef) * VectInverse.Z / (1 - Coef)
+            ' 1.5, which still fixes x = 3. With a Coef of 1 the stored vector is zero and is kept.
+            ' A Coef of 0 yields NaN or infinity here rather than an exception.
+            If Coef <> 1 Then
+                VectInverse.X = (1 - 1 / Coef) * VectInverse.X / (1 - Coef)
+                VectInverse.Y = (1 - 1 / Coef) * VectInverse.Y / (1 - Coef)
+                VectInverse.Z = (1 - 1 / Coef) * VectInverse.Z / (1 - Coef)
+            End If
             Déplacement1 = New Déplacement(1 / Coef, New Coordonnées(0.0, 0.0, 0.0))
             Déplacement1.Vecteur = VectInverse
 
