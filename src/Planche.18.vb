@@ -79,7 +79,7 @@ Partial Public Class Planche
                     tgt.Z = 2 * (Z - CourbeLT1.Lieu(IdEdit).Z)
                     Routtgt = Sqrt(tgt.X ^ 2 + tgt.Y ^ 2 + tgt.Z ^ 2)
                     Routtgt_1 = Sqrt(tgt_1.X ^ 2 + tgt_1.Y ^ 2 + tgt_1.Z ^ 2)
-                    If IdEdit - 1 > 0 Then
+                    If IdEdit - 1 > 0 And Routtgt > 0 Then
                         ' The incoming tangent of the previous segment keeps its own length but
                         ' takes the new direction, so the curve stays smooth through the point.
                         ' Example: tgt (6,8,0) of length 10 and an old tgt_1 of length 5 give
@@ -112,7 +112,7 @@ Partial Public Class Planche
                     tgt_1.Z = -2 * (Z - CourbeLT1.Lieu(IdEdit + 1).z)
                     Routtgt = Sqrt(tgt.X ^ 2 + tgt.Y ^ 2 + tgt.Z ^ 2)
                     Routtgt_1 = Sqrt(tgt_1.X ^ 2 + tgt_1.Y ^ 2 + tgt_1.Z ^ 2)
-                    If IdEdit + 1 <= CourbeLT1.Tangentes0.Count Then
+                    If IdEdit + 1 <= CourbeLT1.Tangentes0.Count And Routtgt_1 > 0 Then
                         ' The next point's outgoing tangent is rescaled to the new direction and
                         ' keeps its own length, mirroring the outgoing-tangent case.
                         tgt.X = tgt_1.X * Routtgt / Routtgt_1
@@ -334,6 +334,7 @@ Partial Public Class Planche
                 nLong = ÉdLong.Nombre
             Else
                 nLong = 1
+                ÉdLong.Dispose()
                 Me.Refresh()
                 Exit Sub
             End If
