@@ -57,7 +57,8 @@ Partial Public Class Planche
                         Cercle1.Vecteur = New Vecteur(Coor.X, Coor.Y, Coor.Z)
                     Else
                         ' On cancel the circle is not changed or validated.
-                        Exit Sub
+                        EdiHV.Dispose()
+                        Exit Select
                     End If
                     Cercle1.Valider()
                     ' The selection is emptied before Voir so only the edited circle is shown as
@@ -80,13 +81,13 @@ Partial Public Class Planche
                             Voir(Cercle1)
                         End If
                     Else
-                        Exit Sub
+                        Exit Select
                     End If
                 Case 2
                     EdiAngle.Text = "ORIGINE"
                     EdiAngle.Nombre = Cercle1.Alpha0
                     EdiAngle.Aide("Origine (modifier un cercle en 2D)")
-                    If EdiAngle.ShowDialog() = DialogResult.OK Then Cercle1.Alpha0 = EdiAngle.Nombre Else Exit Sub
+                    If EdiAngle.ShowDialog() = DialogResult.OK Then Cercle1.Alpha0 = EdiAngle.Nombre Else Exit Select
                     Cercle1.Valider()
                     EntitésSélectionnées = New Collection
                     Voir(Cercle1)
@@ -94,7 +95,7 @@ Partial Public Class Planche
                     EdiAngle.Text = "EXTREMITE"
                     EdiAngle.Nombre = Cercle1.Alpha1
                     EdiAngle.Aide("Extrémité (modifier un cercle en 2D)")
-                    If EdiAngle.ShowDialog = DialogResult.OK Then Cercle1.Alpha1 = EdiAngle.Nombre Else Exit Sub
+                    If EdiAngle.ShowDialog = DialogResult.OK Then Cercle1.Alpha1 = EdiAngle.Nombre Else Exit Select
                     Cercle1.Valider()
                     EntitésSélectionnées = New Collection
                     Voir(Cercle1)
@@ -286,6 +287,7 @@ Partial Public Class Planche
                             '           tangente suivante dans le meme sens que la précéndente
                             Dim U As Double = Math.Sqrt(CourbeLT1.Tangentes0(IdEdit).X ^ 2 + CourbeLT1.Tangentes0(IdEdit).Y ^ 2 + CourbeLT1.Tangentes0(IdEdit).Z ^ 2)
                             Dim V As Double = Math.Sqrt(CourbeLT1.Tangentes1(IdEdit - 1).X ^ 2 + CourbeLT1.Tangentes1(IdEdit - 1).Y ^ 2 + CourbeLT1.Tangentes1(IdEdit - 1).Z ^ 2)
+                            If U > 0 Then
                             ' The edited incoming tangent at point IdEdit also sets the direction
                             ' of the outgoing tangent at point IdEdit-1, while that tangent keeps
                             ' its own length V. For example, a new tangent (3, 4, 0) has U = 5,
@@ -295,6 +297,7 @@ Partial Public Class Planche
                             C.Z = CourbeLT1.Tangentes0(IdEdit).Z * V / U
                             CourbeLT1.Tangentes1.Remove(IdEdit - 1)
                             CourbeLT1.Tangentes1.Add(C, , IdEdit - 1)
+                            End If
                         End If
                         '       on valide le nouvel objet
                         CourbeLT1.Valider()
@@ -333,6 +336,7 @@ Partial Public Class Planche
                             '           tangente suivante dans le meme sens que la précéndente
                             Dim U As Double = Math.Sqrt(CourbeLT1.Tangentes1(IdEdit).X ^ 2 + CourbeLT1.Tangentes1(IdEdit).Y ^ 2 + CourbeLT1.Tangentes1(IdEdit).Z ^ 2)
                             Dim V As Double = Math.Sqrt(CourbeLT1.Tangentes0(IdEdit + 1).X ^ 2 + CourbeLT1.Tangentes0(IdEdit + 1).Y ^ 2 + CourbeLT1.Tangentes0(IdEdit + 1).Z ^ 2)
+                            If U > 0 Then
                             ' This mirrors the incoming case: the next point's incoming tangent
                             ' takes the new direction and keeps its own length V.
                             C.X = CourbeLT1.Tangentes1(IdEdit).X * V / U
@@ -340,6 +344,7 @@ Partial Public Class Planche
                             C.Z = CourbeLT1.Tangentes1(IdEdit).Z * V / U
                             CourbeLT1.Tangentes0.Remove(IdEdit + 1)
                             CourbeLT1.Tangentes0.Add(C, , IdEdit + 1)
+                            End If
                         End If
                         '       on valide le nouvel objet
                         CourbeLT1.Valider()
