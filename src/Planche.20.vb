@@ -352,7 +352,7 @@ Partial Public Class Planche
                 Case "A"
                     Symbole1.Position = New Vecteur(Pm.X, Pm.Y, Dessin1.Profondeur)
                     If Pm.X - Cr.Centre.X = 0 Then
-                        Symbole1.Orientation = 0
+                        Symbole1.Orientation = Sign(Pm.Y - Cr.Centre.Y) * PI / 2
                     Else
                         ' The orientation follows the radius that passes through the clicked
                         ' point.
