@@ -119,7 +119,7 @@ Partial Public Class Planche
                             ' Figure links are shifted past the highest figure number in this
                             ' project so pasted figures do not merge with existing ones. For
                             ' example, Lien 2 with FigureMax() = 5 gives 7.
-                            NouvFigure = ModuleGlobal.Point1.Lien + NumFig
+                            NouvFigure = If(ModuleGlobal.Point1.Lien = 0, 0, ModuleGlobal.Point1.Lien + NumFig)
                             P = Déplace(ModuleGlobal.Point1.Coor, Dessin1.Matrice, Nothing)
                             ' The element is moved into the sheet frame, and Z is compared with
                             ' Profondeur to a tolerance of 1e-7. The point is rebuilt in the
@@ -137,9 +137,9 @@ Partial Public Class Planche
                             Dim D As Droite
                             Dim NouvFigure As Long
                             ModuleGlobal.Droite1 = CType(Élément, Droite)
-                            NouvFigure = ModuleGlobal.Droite1.Lien + NumFig
+                            NouvFigure = If(ModuleGlobal.Droite1.Lien = 0, 0, ModuleGlobal.Droite1.Lien + NumFig)
                             D = CType(Monter(ModuleGlobal.Droite1, Dessin1.Matrice, Nothing), Droite)
-                            If Math.Abs(D.Pt0.Z - Dessin1.Profondeur) >= 0.0000001 Or Math.Abs(D.Pt1.Z - Dessin1.Profondeur) >= 0.000001 Then
+                            If Math.Abs(D.Pt0.Z - Dessin1.Profondeur) >= 0.0000001 Or Math.Abs(D.Pt1.Z - Dessin1.Profondeur) >= 0.0000001 Then
                                 ' Both ends are forced to the sheet depth even when only one was
                                 ' off, so the pasted line lies in the sheet plane.
                                 D.Pt0.Z = Dessin1.Profondeur
@@ -156,7 +156,7 @@ Partial Public Class Planche
                             Dim P As Coordonnées
                             Dim NouvFigure As Long
                             ModuleGlobal.Cercle1 = CType(Élément, Cercle)
-                            NouvFigure = ModuleGlobal.Cercle1.Lien + NumFig
+                            NouvFigure = If(ModuleGlobal.Cercle1.Lien = 0, 0, ModuleGlobal.Cercle1.Lien + NumFig)
                             C = CType(Monter(ModuleGlobal.Cercle1, Dessin1.Matrice, Nothing), Cercle)
                             ' When |Matrice(2,2)| is within 1e-7 of 1, the circle is kept as a
                             ' Cercle and only its centre depth is corrected. Any other circle is
@@ -196,7 +196,7 @@ Partial Public Class Planche
                             Dim P As Coordonnées
                             Dim NouvFigure As Long
                             CLT = CType(Élément, CourbeLT)
-                            NouvFigure = CLT.Lien + NumFig
+                            NouvFigure = If(CLT.Lien = 0, 0, CLT.Lien + NumFig)
                             ' The curve is read in the sheet frame. The copy is built at the sheet
                             ' depth, then put back in the global frame by Démonter.
                             L = CType(Monter(CLT, Dessin1.Matrice, Nothing), CourbeLT)
@@ -243,7 +243,7 @@ Partial Public Class Planche
                             Dim P As Coordonnées
                             Dim NouvFigure As Long
                             B = CType(Élément, Bézier)
-                            NouvFigure = B.Lien + NumFig
+                            NouvFigure = If(B.Lien = 0, 0, B.Lien + NumFig)
                             C = CType(Monter(B, Dessin1.Matrice, Nothing), Bézier)
                             ModuleGlobal.Bézier1 = New Bézier(New Collection)
                             P = Nothing
