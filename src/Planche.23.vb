@@ -8,7 +8,7 @@ Partial Public Class Planche
     Private Sub Hachurer()
         Dim g As Graphics = Dessin1.PictureBox1.CreateGraphics
         ' With no outline, return before the options dialog is shown.
-        If Contour.Count = 0 Then Exit Sub
+        If Contour.Count = 0 Then g.Dispose() : Exit Sub
         Dim r, s, t, u, v, w, x, y As Double
         Dim FrontièreTemporaire As New Microsoft.VisualBasic.Collection
         Dim Ajustement As OptionsHachures
@@ -167,11 +167,13 @@ Partial Public Class Planche
         Next p
         If Allu = False Then MsgBox("Surface hachurée ~ " & Int(Surf), MsgBoxStyle.OkOnly, Mode)
         Cursor.Current = Windows.Forms.Cursors.Default
+        g.Dispose()
     End Sub
 
     Private Sub Remplir()
         Dim g As Graphics = Dessin1.PictureBox1.CreateGraphics
         Dim path As New GraphicsPath
+        Dim Pinceau As New SolidBrush(CouleurParDéfaut)
         Dim D As Droite
         Dim a, b As PointF
         For Each c In Contour
@@ -183,10 +185,13 @@ Partial Public Class Planche
                     a = New PointF(D.Pt0.X * Dessin1.RapportGlobal + Dessin1.H0 + Dessin1.dH, Dessin1.V0 - (D.Pt0.Y * Dessin1.RapportGlobal + Dessin1.dV))
                     b = New PointF(D.Pt1.X * Dessin1.RapportGlobal + Dessin1.H0 + Dessin1.dH, Dessin1.V0 - (D.Pt1.Y * Dessin1.RapportGlobal + Dessin1.dV))
                     path.AddLine(a, b)
-                    g.FillPath(New SolidBrush(CouleurParDéfaut), path)
+                    g.FillPath(Pinceau, path)
             End Select
         Next c
         MsgBox("Pause")
+        Pinceau.Dispose()
+        path.Dispose()
+        g.Dispose()
     End Sub
 #End Region
 
