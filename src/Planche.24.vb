@@ -201,6 +201,7 @@ Partial Public Class Planche
             End If
         Next
         Progression.Visible = False
+        If Surf = 0 Then GoTo Sortie
         Point1 = New ModuleGéométrie.Point3D
         ' Every column is one step wide, so the width cancels out. Summed span lengths stand in
         ' for the area, and the centroid is the length-weighted mean of the midpoints.
