@@ -282,6 +282,7 @@ Partial Public Class Planche
     Private Sub MenuTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuTest.Click
         Dim EditeurCouleur As New EditeurCouleur
         EditeurCouleur.ShowDialog()
+        EditeurCouleur.Dispose()
     End Sub
 
     Private Sub MnuImprimer_Select(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuImprimer.Select
@@ -458,6 +459,7 @@ Partial Public Class Planche
                 EditeurLongueur.Aide("Raccorder")
                 EditeurLongueur.Text = "RAYON"
                 EditeurLongueur.Nombre = 5
+                EditeurLongueur.Show()
 
                 FeuilleDidactique.Aide = "Raccorder"
                 FeuilleDidactique.Explication.Lines = {"Etape 8 : Raccorder par un rayon", " ",
@@ -585,6 +587,7 @@ Partial Public Class Planche
                 ' tests after the dialog closes.
                 Mode = "STOP"
         End Select
+        FeuilleDidactique.Dispose()
 
     End Sub
 
