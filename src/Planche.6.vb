@@ -68,6 +68,7 @@ Partial Public Class Planche
                     HelpProvider1.HelpNamespace = ChmPath & "\Normalisation.chm"
                     HelpProvider1.SetHelpKeyword(Me, Symbole1.Nom)
                 End If
+                CatSymb.Dispose()
         End Select
 
     End Sub
