@@ -67,6 +67,7 @@ Partial Public Class Planche
             Result = New Point3D(X, Y, Z)
         End If
 
+        Sauf = New Collection
         'modification possible des coordonnées du point
         If Me.Shift Then
             ' Shift is cleared so the next point does not open the numeric editor again.
@@ -95,6 +96,7 @@ Partial Public Class Planche
                     Result = New Point3D(E)
                     E1.Dispose()
                 Else
+                    E1.Dispose()
                     Exit Function
                 End If
 
@@ -111,6 +113,7 @@ Partial Public Class Planche
                     Result = New Point3D(E)
                     E1.Dispose()
                 Else
+                    E1.Dispose()
                     Exit Function
                 End If
 
@@ -135,6 +138,7 @@ Partial Public Class Planche
                     Result = New Point3D(F1)
                     E1.Dispose()
                 Else
+                    E1.Dispose()
                     Exit Function
                 End If
             End If
@@ -265,7 +269,7 @@ Partial Public Class Planche
             Dessin1.Top = 0
             Dessin1.Height = Parent.ClientSize.Height
             Dessin1.Left = BarreOutils.Width
-            Dessin1.Width = Parent.ClientSize.Width
+            Dessin1.Width = Parent.ClientSize.Width - BarreOutils.Width
         End If
 
         ' Each call numbers the sheet again and renames its title.
@@ -296,7 +300,7 @@ Partial Public Class Planche
             Dessin1.Top = 0
             Dessin1.Height = Parent.ClientSize.Height
             Dessin1.Left = BarreOutils.Width
-            Dessin1.Width = Parent.ClientSize.Width
+            Dessin1.Width = Parent.ClientSize.Width - BarreOutils.Width
         End If
         Dessin1.AdaptEcran()
         ' This is recomputed after Dessin1.AdaptEcran so the snapping distance follows the new
