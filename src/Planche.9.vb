@@ -480,7 +480,7 @@ Partial Public Class Planche
         EditeurTaille.Text = "FLECHES"
         EditeurTaille.Cellule.Text = Format(TailleDesFlèches, "0")
 
-        If EditeurTaille.ShowDialog() = Windows.Forms.DialogResult.OK Then
+        If EditeurTaille.ShowDialog() = Windows.Forms.DialogResult.OK AndAlso EditeurTaille.Nombre > -0.5 AndAlso EditeurTaille.Nombre < 255.5 Then
             ' CByte fails for sizes outside 0 to 255.
             TailleDesFlèches = CByte(EditeurTaille.Nombre)
 
@@ -527,7 +527,7 @@ Partial Public Class Planche
         End If
 
         ' A cancelled dialog leaves Text unchanged, and it is still cleaned below.
-        If Cote1.Text Is Nothing Then Exit Sub
+        If Cote1.Text Is Nothing Then EditeurTexte.Dispose() : Exit Sub
         ' Double quotes become two apostrophes. Dots become commas before the numeric test, so
         ' 12.5 is tested as 12,5.
         Cote1.Text = Cote1.Text.Replace(Chr(34), "''")
