@@ -5,8 +5,8 @@ Partial Public Class Planche
     Inherits System.Windows.Forms.Form
 
     Private Sub Planche_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
-        ' Any key release clears Shift, not only the Shift key itself.
-        Shift = False
+        ' Only the release of the Shift key itself clears Shift.
+        If e.KeyCode = System.Windows.Forms.Keys.ShiftKey Then Shift = False
     End Sub
 
     Private Sub Dessin1_Zoomée(ByVal Rapport As Object) Handles Dessin1.Zoomée
