@@ -18,7 +18,7 @@ Partial Public Class QuatreVues
         Rep = Repère(Choix, Où, Près, Nothing, Dans)
         ' "Rien" after the pick means nothing was chosen, so the command ends before the dialog
         ' opens.
-        If Choix = "Rien" Then Exit Sub
+        If Choix = "Rien" Then ED.Dispose() : Exit Sub
         Voir(Géométrie(Rep))
         With ED
             .Text = "DIAMETRE"
@@ -36,6 +36,7 @@ Partial Public Class QuatreVues
                 ' Cancelling clears the selection and leaves the drawing unchanged.
                 EntitésSélectionnées = New Collection
                 Me.Refresh()
+                ED.Dispose()
                 Exit Sub
             End If
         End With
@@ -141,9 +142,9 @@ Partial Public Class QuatreVues
                 ' The seed axis is chosen away from the largest component of the start tangent so
                 ' that V1 × V2 does not come out near zero. V3 and then V2 = V3 × V1 give a
                 ' right-angled frame with V1, the section normal, in row 2.
-                If V1.X > V1.Y And V1.X > V1.Z Then
+                If Math.Abs(V1.X) > Math.Abs(V1.Y) And Math.Abs(V1.X) > Math.Abs(V1.Z) Then
                     V2 = New Vecteur(0, 1, 0)
-                ElseIf V1.Y > V1.X And V1.Y > V1.Z Then
+                ElseIf Math.Abs(V1.Y) > Math.Abs(V1.X) And Math.Abs(V1.Y) > Math.Abs(V1.Z) Then
                     V2 = New Vecteur(0, 0, 1)
                 Else
                     V2 = New Vecteur(1, 0, 0)
@@ -236,9 +237,9 @@ Partial Public Class QuatreVues
                 V1.Y = Bézier1.Réseau(2).Y - Bézier1.Réseau(1).Y
                 V1.Z = Bézier1.Réseau(2).Z - Bézier1.Réseau(1).Z
                 V1.Longueur = 1
-                If V1.X > V1.Y And V1.X > V1.Z Then
+                If Math.Abs(V1.X) > Math.Abs(V1.Y) And Math.Abs(V1.X) > Math.Abs(V1.Z) Then
                     V2 = New Vecteur(0, 1, 0)
-                ElseIf V1.Y > V1.X And V1.Y > V1.Z Then
+                ElseIf Math.Abs(V1.Y) > Math.Abs(V1.X) And Math.Abs(V1.Y) > Math.Abs(V1.Z) Then
                     V2 = New Vecteur(0, 0, 1)
                 Else
                     V2 = New Vecteur(1, 0, 0)
