@@ -172,9 +172,9 @@ Partial Public Class QuatreVues
                 ' This seed axis serves the first frame only. Z and X are rebuilt by cross
                 ' products right after, so X ends up perpendicular to the tangent whichever axis
                 ' is picked, provided it is not parallel to it.
-                If Y.X > Y.Y And Y.X > Y.Z Then
+                If Abs(Y.X) > Abs(Y.Y) And Abs(Y.X) > Abs(Y.Z) Then
                     X = New Vecteur(0, 1, 0)
-                ElseIf Y.Y > Y.X And Y.Y > Y.Z Then
+                ElseIf Abs(Y.Y) > Abs(Y.X) And Abs(Y.Y) > Abs(Y.Z) Then
                     X = New Vecteur(0, 0, 1)
                 Else
                     X = New Vecteur(1, 0, 0)
@@ -250,9 +250,9 @@ Partial Public Class QuatreVues
                 ' tangent from the last leg.
                 Y = New Vecteur(New Point3D(CType(Bézier1.Réseau(1), Coordonnées)), New Point3D(CType(Bézier1.Réseau(2), Coordonnées)))
                 Y.Longueur = 1
-                If Y.X > Y.Y And Y.X > Y.Z Then
+                If Abs(Y.X) > Abs(Y.Y) And Abs(Y.X) > Abs(Y.Z) Then
                     X = New Vecteur(0, 1, 0)
-                ElseIf Y.Y > Y.X And Y.Y > Y.Z Then
+                ElseIf Abs(Y.Y) > Abs(Y.X) And Abs(Y.Y) > Abs(Y.Z) Then
                     X = New Vecteur(0, 0, 1)
                 Else
                     X = New Vecteur(1, 0, 0)
