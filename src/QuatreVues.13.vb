@@ -28,7 +28,6 @@ Partial Public Class QuatreVues
         Else
             str = "Droite Cercle Courbe MiCô Courbe de Bézier"
             Rep = Repère(str, Où, Près, Sauf, Dans)
-            Sauf = New Collection
             ' "Rien" means nothing was found near the click; the axis stays picked for another
             ' try.
             If str = "Rien" Then Exit Sub
@@ -48,6 +47,7 @@ Partial Public Class QuatreVues
                 Else
                     EntitésSélectionnées = New Collection
                     Me.Refresh()
+                    Angle.Dispose()
                     Exit Sub
                 End If
                 Angle.Dispose()
@@ -83,6 +83,7 @@ Partial Public Class QuatreVues
             PetitPoucet()
             Me.Refresh()
             Droite1 = New Droite(0, 1)
+            Sauf = New Collection
             P1 = Nothing
             Surface1 = New Surface(New Collection)
         End If
@@ -277,6 +278,7 @@ Partial Public Class QuatreVues
                         Me.Refresh()
                         Point1 = Nothing
                         Plan1 = Nothing
+                        Editeur.Dispose()
                         Exit Sub
                     End If
                 Loop Until D <> 0
@@ -315,6 +317,7 @@ Partial Public Class QuatreVues
                             Me.Refresh()
                             Point1 = Nothing
                             Plan1 = Nothing
+                            Editeur.Dispose()
                             Exit Sub
                         End If
                     Loop Until D <> 0
