@@ -76,14 +76,15 @@ Partial Public Class QuatreVues
                             ' The arrival tangent takes the direction of the edited tangent and
                             ' keeps its own length. Example: new tangent (3,4,0) has length 5 and
                             ' the old arrival tangent has length 10, giving (6,8,0). A zero entry
-                            ' makes T zero, and the Double division gives NaN or infinity without
-                            ' raising an error.
+                            ' makes T zero, and the arrival tangent is then left as it is.
                             T1 = Math.Sqrt(CourbeLT1.Tangentes1(IdEdit - 1).X ^ 2 + CourbeLT1.Tangentes1(IdEdit - 1).y ^ 2 + CourbeLT1.Tangentes1(IdEdit - 1).Z ^ 2)
+                            If T > 0 Then
                             Pt0.X = CourbeLT1.Tangentes0(IdEdit).X * T1 / T
                             Pt0.Y = CourbeLT1.Tangentes0(IdEdit).Y * T1 / T
                             Pt0.Z = CourbeLT1.Tangentes0(IdEdit).Z * T1 / T
                             CourbeLT1.Tangentes1.Remove(IdEdit - 1)
                             CourbeLT1.Tangentes1.Add(Pt0, , IdEdit - 1)
+                            End If
                         End If
                         CourbeLT1.Valider()
                         ' The edited curve replaces the stored one at the same index.
@@ -109,11 +110,13 @@ Partial Public Class QuatreVues
                             T0 = Math.Sqrt(CourbeLT1.Tangentes0(IdEdit + 1).X ^ 2 + CourbeLT1.Tangentes0(IdEdit + 1).y ^ 2 + CourbeLT1.Tangentes0(IdEdit + 1).Z ^ 2)
                             ' Mirror of the outgoing case: the next departure tangent takes the
                             ' edited direction and keeps its own length T0.
+                            If T1 > 0 Then
                             Pt1.X = CourbeLT1.Tangentes1(IdEdit).X * T0 / T1
                             Pt1.Y = CourbeLT1.Tangentes1(IdEdit).Y * T0 / T1
                             Pt1.Z = CourbeLT1.Tangentes1(IdEdit).Z * T0 / T1
                             CourbeLT1.Tangentes0.Remove(IdEdit + 1)
                             CourbeLT1.Tangentes0.Add(Pt1, , IdEdit + 1)
+                            End If
                         End If
                         CourbeLT1.Valider()
                         Géométrie.Remove(Iédit)
@@ -202,6 +205,9 @@ Partial Public Class QuatreVues
                         EntitésSélectionnées = New Collection
                         Voir(Cercle1)
                     Else
+                        EdP.Dispose()
+                        EdN.Dispose()
+                        EdA.Dispose()
                         Exit Sub
                     End If
                     EdP.Dispose()
@@ -211,6 +217,8 @@ Partial Public Class QuatreVues
                     If EdN.ShowDialog() = Windows.Forms.DialogResult.OK Then
                         R0 = EdN.Nombre
                     Else
+                        EdN.Dispose()
+                        EdA.Dispose()
                         Exit Sub
                     End If
                     ' A zero or negative radius is ignored: the circle stays unchanged and no
@@ -227,6 +235,8 @@ Partial Public Class QuatreVues
                     If EdA.ShowDialog() = Windows.Forms.DialogResult.OK Then
                         Cercle1.Alpha0 = EdA.Nombre
                     Else
+                        EdN.Dispose()
+                        EdA.Dispose()
                         Exit Sub
                     End If
                     Cercle1.Valider(36)
@@ -238,6 +248,8 @@ Partial Public Class QuatreVues
                     If EdA.ShowDialog() = Windows.Forms.DialogResult.OK Then
                         Cercle1.Alpha1 = EdA.Nombre
                     Else
+                        EdN.Dispose()
+                        EdA.Dispose()
                         Exit Sub
                     End If
                     Cercle1.Valider(36)
