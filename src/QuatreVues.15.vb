@@ -279,6 +279,7 @@ Partial Public Class QuatreVues
 				EntitésSélectionnées = New Collection
 				Me.Refresh()
 				Droite1 = New Droite(0, 1)
+				EditeurAngle.Dispose()
 				Exit Sub
 			End If
 			
