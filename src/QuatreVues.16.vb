@@ -286,9 +286,11 @@ Partial Public Class QuatreVues
             ' The stored vector is read as (1 - r) times the centre, so dividing by (1 - r) gives
             ' the centre back, and (1 - 1/r) times it is the vector of the inverse, ratio 1/r.
             ' Example: r = 2, centre C, stored vector -C; new vector (0.5)(-C)/(-1) = 0.5C.
-            Vec.X = (1 - 1 / r) * Vec.X / (1 - r)
-            Vec.Y = (1 - 1 / r) * Vec.Y / (1 - r)
-            Vec.Z = (1 - 1 / r) * Vec.Z / (1 - r)
+            If r <> 1 Then
+                Vec.X = (1 - 1 / r) * Vec.X / (1 - r)
+                Vec.Y = (1 - 1 / r) * Vec.Y / (1 - r)
+                Vec.Z = (1 - 1 / r) * Vec.Z / (1 - r)
+            End If
             Déplacement1 = New Déplacement(1 / r, New Coordonnées(0, 0, 0))
             Déplacement1.Vecteur = Vec
         ElseIf Déplacement1.Typ = "Symétrie" Then
@@ -373,6 +375,7 @@ Partial Public Class QuatreVues
             Else
                 L = 1
                 Me.Refresh()
+                Lon.Dispose()
                 Exit Sub
             End If
         Loop Until L > 0
