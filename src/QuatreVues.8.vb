@@ -44,11 +44,13 @@ Partial Public Class QuatreVues
         ' call has given both a plane and a surface. Until then each click adds one more pick.
         If Plan1.Visible Then
             If Surface1.Visible Then
-                ' If both surfaces are held, the Bézier result below replaces this one.
+                ' If both surfaces are held, the Bézier curves below are added to these.
                 Intersections = IntSurfPln(Surface1, Plan1)
             End If
             If SurfaceBézier1.Visible Then
-                Intersections = IntSurfPln(SurfaceBézier1, Plan1)
+                For Each Co In IntSurfPln(SurfaceBézier1, Plan1)
+                    Intersections.Add(Co)
+                Next
             End If
             If Surface1.Visible Or SurfaceBézier1.Visible Then
                 For Each Co In Intersections
@@ -135,6 +137,7 @@ Partial Public Class QuatreVues
         Dim Dan As New EditeurAngle
         Dim Dlg As New EditeurLongueur
 
+        Try
         If Shift Then
             ' Shift is cleared here, so one press applies to one pick only.
             Shift = False
@@ -273,9 +276,11 @@ Partial Public Class QuatreVues
             End Select
         End If
 
+        Finally
         Dvr.Dispose()
         Dan.Dispose()
         Dlg.Dispose()
+        End Try
 
         ' Reached by every path that did not cancel, with or without Shift.
         Géométrie.Add(Point1)
