@@ -102,6 +102,7 @@ Partial Public Class QuatreVues
                 MsgBox(" Le point est sur la droite:" & vbCr & _
                 " La perpendiculaire est indéterminée", MsgBoxStyle.Information, "ATTENTION")
                 Point1 = New Point3D : Droite1 = New Droite(0, 1) : EntitésSélectionnées = New Collection
+                Sauf = New Collection
                 Me.Refresh()
                 ValidX = False : ValidY = False : ValidZ = False
                 Exit Sub
