@@ -76,8 +76,6 @@ Public Class Symbolisation
     End Sub
     Private Sub dessineCourbeLT2D(ByVal CLT As CourbeLT, ByVal graphique As Graphics)
         Dim Coor As Coordonnées
-        Dim stylo As New Pen(CLT.Couleur)
-
         Dim H, V As Single
 
         ' The curve is skipped without drawing when any of these requirements is missing.
@@ -86,6 +84,7 @@ Public Class Symbolisation
         If CLT.Tangentes1.Count = 0 Then Exit Sub
         If CLT.Points.Count < 2 Then Exit Sub
         If CLT.Visible = False Then Exit Sub
+        Dim stylo As New Pen(CLT.Couleur)
         stylo.Width = CLT.Largeur / 3
 
         If CLT.Style Is Nothing Then
@@ -244,9 +243,12 @@ Public Class Symbolisation
             Dim pen2 As New Pen(Color.Red)
             pen2.Width = 2
             Graphique.DrawPath(pen2, gp)
+            pen2.Dispose()
         Else
             Graphique.FillPath(Brosse, gp)
         End If
+        Brosse.Dispose()
+        gp.Dispose()
 
 
     End Sub
@@ -263,10 +265,14 @@ Public Class Symbolisation
 
                 Case "Vallevo.ModuleGéométrie+Droite"
                     Dim Drt As Droite = CType(objet, Droite)
-                    DessineSegment2D(Drt, Graphique, New Pen(Color.Black))
+                    Using Stylo As New Pen(Color.Black)
+                        DessineSegment2D(Drt, Graphique, Stylo)
+                    End Using
                 Case "Vallevo.ModuleGéométrie+Cercle"
                     Dim Crcl As Cercle = CType(objet, Cercle)
-                    DessineArc2D(Crcl, Graphique, New Pen(Color.Black))
+                    Using Stylo As New Pen(Color.Black)
+                        DessineArc2D(Crcl, Graphique, Stylo)
+                    End Using
                 Case "Vallevo.ModuleGéométrie+CourbeLT"
                     Dim CLT As CourbeLT = CType(objet, CourbeLT)
                     dessineCourbeLT2D(CLT, Graphique)
