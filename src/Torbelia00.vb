@@ -62,7 +62,7 @@ Partial Public Class FeuilleMère
             Point1.Y = 0
             Dim Coul As Integer
             Input(FF, Coul)
-            Point1.Couleur = Black
+            Point1.Couleur = FromArgb(Coul)
             If Point1.Couleur.R = Point1.Couleur.G And Point1.Couleur.R = Point1.Couleur.B Then
             End If
             Point1.Visible = True
@@ -195,8 +195,8 @@ Partial Public Class FeuilleMère
                     dx2 = Cote1.DroiteB.Pt1.X - Cote1.DroiteB.Pt0.X
                     dy1 = Cote1.DroiteA.Pt1.Y - Cote1.DroiteA.Pt0.Y
                     dy2 = Cote1.DroiteB.Pt1.Y - Cote1.DroiteB.Pt0.Y
-                    If dx1 <> 0 Then pente1 = Math.Abs(dy1 / dx1)
-                    If dx2 <> 0 Then pente2 = Math.Abs(dy2 / dx2)
+                    If dx1 <> 0 Then pente1 = Math.Abs(dy1 / dx1) Else pente1 = Double.MaxValue
+                    If dx2 <> 0 Then pente2 = Math.Abs(dy2 / dx2) Else pente2 = Double.MaxValue
                     'Le cas droite horizontale ou verticale
                     If Math.Abs(pente1 - pente2) < 0.0001 Then
                         Cote1.Type = TypeCote.CoteParallèle
