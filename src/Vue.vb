@@ -34,7 +34,7 @@ Public Class Vue
     Public Event Zoomée()
 
     Private Sub PictureBox1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PictureBox1.Paint
-        Dim Crayon As New Pen(CouleurRéférentiels), Pinceau As New SolidBrush(CouleurPapier)
+        Dim Crayon As New Pen(CouleurRéférentiels), Pinceau As New SolidBrush(CouleurPapier), PinceauTexte As New SolidBrush(CouleurRéférentiels)
         Dim Height1, Width1, dx, dy, Height2, Width2 As Single
         Dim Dim1 As New SizeF
 
@@ -48,7 +48,7 @@ Public Class Vue
         AxZ = Déplace(AxeZ, Matrice)
         Height1 = H0
         Width1 = Me.Height - V0
-        Dim1 = e.Graphics.MeasureString("x", PoliceXYZ, New SizeF(500, 500), New StringFormat(), dx, dy)
+        Dim1 = e.Graphics.MeasureString("x", PoliceXYZ, New SizeF(500, 500), StringFormat.GenericDefault, dx, dy)
 
         ' Dessin des axes
         Height2 = H0 + AxX.X
@@ -63,7 +63,7 @@ Public Class Vue
             ' The label sits on a paper-coloured box so the axis line does not run through the
             ' letter. The box size measured for "x" is reused for "y" and "z".
             e.Graphics.FillRectangle(Pinceau, Height2 - Dim1.Width / 2, Width2 - Dim1.Height / 2, Dim1.Width, Dim1.Height)
-            e.Graphics.DrawString("x", PoliceXYZ, New SolidBrush(CouleurRéférentiels), Height2 - Dim1.Width / 2, Width2 - Dim1.Height / 2)
+            e.Graphics.DrawString("x", PoliceXYZ, PinceauTexte, Height2 - Dim1.Width / 2, Width2 - Dim1.Height / 2)
         End If
         Height2 = H0 + AxY.X
         Width2 = Me.Height - (V0 + AxY.Y)
@@ -71,7 +71,7 @@ Public Class Vue
         If Height1 = Height2 And Width1 = Width2 Then
         Else
             e.Graphics.FillRectangle(Pinceau, Height2 - Dim1.Width / 2, Width2 - Dim1.Height / 2, Dim1.Width, Dim1.Height)
-            e.Graphics.DrawString("y", PoliceXYZ, New SolidBrush(CouleurRéférentiels), Height2 - Dim1.Width / 2, Width2 - Dim1.Height / 2)
+            e.Graphics.DrawString("y", PoliceXYZ, PinceauTexte, Height2 - Dim1.Width / 2, Width2 - Dim1.Height / 2)
         End If
         Height2 = H0 + AxZ.X
         Width2 = Me.Height - (V0 + AxZ.Y)
@@ -79,7 +79,7 @@ Public Class Vue
         If Height1 = Height2 And Width1 = Width2 Then
         Else
             e.Graphics.FillRectangle(Pinceau, Height2 - Dim1.Width / 2, Width2 - Dim1.Height / 2, Dim1.Width, Dim1.Height)
-            e.Graphics.DrawString("z", PoliceXYZ, New SolidBrush(CouleurRéférentiels), Height2 - Dim1.Width / 2, Width2 - Dim1.Height / 2)
+            e.Graphics.DrawString("z", PoliceXYZ, PinceauTexte, Height2 - Dim1.Width / 2, Width2 - Dim1.Height / 2)
         End If
 
         ' Dessin de la géométrie
@@ -137,6 +137,9 @@ Public Class Vue
                     DessinePlan(DirectCast(Objet, Plan), e.Graphics, True)
             End Select
         Next
+        Crayon.Dispose()
+        Pinceau.Dispose()
+        PinceauTexte.Dispose()
     End Sub
 
     ''' <summary>
@@ -350,7 +353,7 @@ Public Class Vue
         ' Tangentes0 and Tangentes1 up to index Lieu.Count - 1, and Lieu up to Lieu.Count.
         Dim CoP As Coordonnées
         ' Abandon si le dessin n'est pas réalisable
-        If CLT.Lieu.Count = 0 Or CLT.Tangentes0.Count = 0 Or CLT.Tangentes1.Count = 0 Then Exit Sub
+        If CLT.Lieu.Count = 0 Or CLT.Tangentes0.Count = 0 Or CLT.Tangentes1.Count = 0 Then Crayon.Dispose() : Exit Sub
         If Sélection = True Then
             Crayon.Color = Color.Red
         Else
@@ -652,7 +655,7 @@ Public Class Vue
             End If
         End If
         ' DrawLines cannot draw fewer than two points, so such a circle is skipped.
-        If Crc.Points.Count < 2 Then Exit Sub
+        If Crc.Points.Count < 2 Then Crayon.Dispose() : Exit Sub
         ' Tracé du cercle par points
         ReDim Pts(0 To Crc.Points.Count - 1)
         For i As Integer = 0 To UBound(Pts)
