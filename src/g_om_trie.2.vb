@@ -69,9 +69,14 @@ Partial Module ModuleGéométrie
                 RacineDegré3.Add(2 * Math.Sqrt(-Tiers1 / 3) * Math.Cos((Math.Acos(Phi) + 2 * k * Pi) / 3) + Moitié1)
             Next
         ElseIf s1 = 0 Then
-            ' The repeated root is added once, so this branch returns two values.
-            RacineDegré3.Add(-3 * xsi / (2 * Tiers1) + Moitié1)
-            RacineDegré3.Add(3 * xsi / Tiers1 + Moitié1)
+            ' The repeated root is added once, so this branch returns two values, or one for a
+            ' triple root.
+            If Tiers1 = 0 Then
+                RacineDegré3.Add(Moitié1)
+            Else
+                RacineDegré3.Add(-3 * xsi / (2 * Tiers1) + Moitié1)
+                RacineDegré3.Add(3 * xsi / Tiers1 + Moitié1)
+            End If
         Else
             RacineDegré3.Add(Rac3(-xsi / 2 + Math.Sqrt(s1)) + Rac3(-xsi / 2 - Math.Sqrt(s1)) + Moitié1)
         End If
@@ -147,15 +152,23 @@ Partial Module ModuleGéométrie
                     Dim Pt As Coordonnées
                     ' Substituting y = m·x + p into (x − cx)² + (y − cy)² = r² gives c·x² + d·x +
                     ' d2 = 0. Both roots are tried below.
-                    m = Drt1.Y / Drt1.X
-                    p = Drt.Pt0.Y - m * Drt.Pt0.X
-                    c = 1 + m ^ 2
-                    d = 2 * m * p - (2 * Crcl.Centre.X + 2 * Crcl.Centre.Y * m)
-                    d2 = p ^ 2 + Crcl.Centre.X ^ 2 + Crcl.Centre.Y ^ 2 - (2 * Crcl.Centre.Y * p + Crcl.Rayon ^ 2)
+                    Dim Vert As Boolean = (Drt1.X = 0)
+                    If Vert Then
+                        c = 1
+                        d = -2 * Crcl.Centre.Y
+                        d2 = Crcl.Centre.Y ^ 2 + (Drt.Pt0.X - Crcl.Centre.X) ^ 2 - Crcl.Rayon ^ 2
+                    Else
+                        m = Drt1.Y / Drt1.X
+                        p = Drt.Pt0.Y - m * Drt.Pt0.X
+                        c = 1 + m ^ 2
+                        d = 2 * m * p - (2 * Crcl.Centre.X + 2 * Crcl.Centre.Y * m)
+                        d2 = p ^ 2 + Crcl.Centre.X ^ 2 + Crcl.Centre.Y ^ 2 - (2 * Crcl.Centre.Y * p + Crcl.Rayon ^ 2)
+                    End If
                     det = d ^ 2 - 4 * c * d2
                     If det < 0 Then Continue For
                     Pt.X = (-d + Math.Sqrt(det)) / (2 * c)
                     Pt.Y = m * Pt.X + p
+                    If Vert Then Pt.Y = Pt.X : Pt.X = Drt.Pt0.X
                     Pt.Z = Dess1.Profondeur
                     a = Crcl(Pt)
                     ' And binds tighter than Or, so the angle is accepted between Alpha0 and
@@ -176,6 +189,7 @@ Partial Module ModuleGéométrie
                     End If
                     Pt.X = (-d - Math.Sqrt(det)) / (2 * c)
                     Pt.Y = m * Pt.X + p
+                    If Vert Then Pt.Y = Pt.X : Pt.X = Drt.Pt0.X
                     Pt.Z = Dess1.Profondeur
                     a = Crcl(Pt)
                     If a >= Crcl.Alpha0 And a <= Crcl.Alpha1 Or a >= Crcl.Alpha1 And a <= Crcl.Alpha0 Then
