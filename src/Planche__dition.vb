@@ -379,7 +379,7 @@ Partial Public Class Planche
                 Me.Dessin1.Top = 0
                 Me.Dessin1.Height = Me.ClientSize.Height
                 Me.Dessin1.Left = BarreOutils.Width
-                Me.Dessin1.Width = Me.ClientSize.Width
+                Me.Dessin1.Width = Me.ClientSize.Width - BarreOutils.Width
 
             End If
 
