@@ -38,7 +38,7 @@ Partial Public Class QuatreVues
                     ' Collections are 1-based, so the first point has no tangent on its other
                     ' side. Otherwise that tangent keeps its own length nrm2 but takes the new
                     ' direction of Tgt1, so both sides stay aligned through the point.
-                    If IdEdit - 1 > 0 Then
+                    If IdEdit - 1 > 0 And Nrm1 > 0 Then
                         Tgt2.X = Tgt1.X * nrm2 / Nrm1
                         Tgt2.Y = Tgt1.Y * nrm2 / Nrm1
                         Tgt2.Z = Tgt1.Z * nrm2 / Nrm1
@@ -65,7 +65,7 @@ Partial Public Class QuatreVues
                     nrm2 = Math.Sqrt(Math.Pow(Tgt2.X, 2) + Math.Pow(Tgt2.Y, 2) + Math.Pow(Tgt2.Z, 2))
                     ' The last segment has no following tangent. Otherwise Tangentes0(IdEdit + 1)
                     ' keeps its length Nrm1 and takes the direction of Tgt2.
-                    If IdEdit + 1 <= CourbeLT1.Tangentes0.Count Then
+                    If IdEdit + 1 <= CourbeLT1.Tangentes0.Count And nrm2 > 0 Then
                         Tgt1.X = Tgt2.X * Nrm1 / nrm2
                         Tgt1.Y = Tgt2.Y * Nrm1 / nrm2
                         Tgt1.Z = Tgt2.Z * Nrm1 / nrm2
