@@ -85,6 +85,7 @@ Partial Public Class QuatreVues
                     EntitésSélectionnées = New Collection
                     Cercle1 = Nothing
                     Me.Refresh()
+                    Dialogue.Dispose()
                     Exit Sub
                 End If
             Loop Until Rayon > 0 And Rayon <> Cercle1.Rayon
@@ -209,6 +210,7 @@ Partial Public Class QuatreVues
             Else
                 EntitésSélectionnées = New Collection
                 Me.Refresh()
+                Dialogue.Dispose()
                 Exit Sub
             End If
         End If
@@ -229,6 +231,7 @@ Partial Public Class QuatreVues
             Else
                 EntitésSélectionnées = New Collection
                 Me.Refresh()
+                Dialogue.Dispose()
                 Exit Sub
             End If
         End If
@@ -259,6 +262,7 @@ Partial Public Class QuatreVues
             Else
                 EntitésSélectionnées = New Collection
                 Me.Refresh()
+                Dialogue.Dispose()
                 Exit Sub
             End If
         End If
@@ -289,6 +293,7 @@ Partial Public Class QuatreVues
             Else
                 EntitésSélectionnées = New Collection
                 Me.Refresh()
+                Dialogue.Dispose()
                 Exit Sub
             End If
         End If
