@@ -75,6 +75,7 @@ fin:
                 ' 4 U-isos at u = 0, 1/3, 2/3, 1, and UBound 9 also gives 4. The temporary
                 ' surface's generators are these U-isos, so its IsoU at v runs across U.
                 Dim NU As Integer = Math.Abs(UBound(Trame, 1)) / 2
+                If NU < 2 Then NU = 2
                 Dim U_ As Double
                 For I = 1 To NU
                     U_ = (I - 1) / (NU - 1)
