@@ -173,8 +173,9 @@ Public Class FeuilleOptions
         If TextBox1.Modified = False Then Exit Sub
         Dim LU As String = TextBox1.Text()
         Dim PosOp As Integer = InStr(LU, ".") : If LU = "&" Then Exit Sub
-        ' The first "." is turned into "," before IsNumeric and CType parse the text.
-        If PosOp > 0 Then LU = Microsoft.VisualBasic.Left(LU, PosOp - 1) & "," & Microsoft.VisualBasic.Right(LU, LU.Length - PosOp)
+        ' The first "." is turned into the current culture's decimal separator before IsNumeric and
+        ' CType parse the text.
+        If PosOp > 0 Then LU = Microsoft.VisualBasic.Left(LU, PosOp - 1) & System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator & Microsoft.VisualBasic.Right(LU, LU.Length - PosOp)
         ' Partial or invalid input, such as "-" while typing, is skipped, and OptionXmini keeps
         ' its last valid value.
         If Not IsNumeric(LU) Then Exit Sub
@@ -185,7 +186,7 @@ Public Class FeuilleOptions
         If TextBox2.Modified = False Then Exit Sub
         Dim LU As String = TextBox2.Text()
         Dim PosOp As Integer = InStr(LU, ".") : If LU = "&" Then Exit Sub
-        If PosOp > 0 Then LU = Microsoft.VisualBasic.Left(LU, PosOp - 1) & "," & Microsoft.VisualBasic.Right(LU, LU.Length - PosOp)
+        If PosOp > 0 Then LU = Microsoft.VisualBasic.Left(LU, PosOp - 1) & System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator & Microsoft.VisualBasic.Right(LU, LU.Length - PosOp)
         If Not IsNumeric(LU) Then Exit Sub
         OptionXmaxi = CType(LU, Double) * OptionUnité
     End Sub
@@ -193,7 +194,7 @@ Public Class FeuilleOptions
         If TextBox3.Modified = False Then Exit Sub
         Dim LU As String = TextBox3.Text()
         Dim PosOp As Integer = InStr(LU, ".") : If LU = "&" Then Exit Sub
-        If PosOp > 0 Then LU = Microsoft.VisualBasic.Left(LU, PosOp - 1) & "," & Microsoft.VisualBasic.Right(LU, LU.Length - PosOp)
+        If PosOp > 0 Then LU = Microsoft.VisualBasic.Left(LU, PosOp - 1) & System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator & Microsoft.VisualBasic.Right(LU, LU.Length - PosOp)
         If Not IsNumeric(LU) Then Exit Sub
         OptionYmini = CType(LU, Double) * OptionUnité
     End Sub
@@ -201,7 +202,7 @@ Public Class FeuilleOptions
         If TextBox4.Modified = False Then Exit Sub
         Dim LU As String = TextBox4.Text()
         Dim PosOp As Integer = InStr(LU, ".") : If LU = "&" Then Exit Sub
-        If PosOp > 0 Then LU = Microsoft.VisualBasic.Left(LU, PosOp - 1) & "," & Microsoft.VisualBasic.Right(LU, LU.Length - PosOp)
+        If PosOp > 0 Then LU = Microsoft.VisualBasic.Left(LU, PosOp - 1) & System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator & Microsoft.VisualBasic.Right(LU, LU.Length - PosOp)
         If Not IsNumeric(LU) Then Exit Sub
         OptionYmaxi = CType(LU, Double) * OptionUnité
     End Sub
@@ -209,7 +210,7 @@ Public Class FeuilleOptions
         If TextBox5.Modified = False Then Exit Sub
         Dim LU As String = TextBox5.Text()
         Dim PosOp As Integer = InStr(LU, ".") : If LU = "&" Then Exit Sub
-        If PosOp > 0 Then LU = Microsoft.VisualBasic.Left(LU, PosOp - 1) & "," & Microsoft.VisualBasic.Right(LU, LU.Length - PosOp)
+        If PosOp > 0 Then LU = Microsoft.VisualBasic.Left(LU, PosOp - 1) & System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator & Microsoft.VisualBasic.Right(LU, LU.Length - PosOp)
         If Not IsNumeric(LU) Then Exit Sub
         OptionZmini = CType(LU, Double) * OptionUnité
     End Sub
@@ -217,7 +218,7 @@ Public Class FeuilleOptions
         If TextBox6.Modified = False Then Exit Sub
         Dim LU As String = TextBox6.Text()
         Dim PosOp As Integer = InStr(LU, ".") : If LU = "&" Then Exit Sub
-        If PosOp > 0 Then LU = Microsoft.VisualBasic.Left(LU, PosOp - 1) & "," & Microsoft.VisualBasic.Right(LU, LU.Length - PosOp)
+        If PosOp > 0 Then LU = Microsoft.VisualBasic.Left(LU, PosOp - 1) & System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator & Microsoft.VisualBasic.Right(LU, LU.Length - PosOp)
         If Not IsNumeric(LU) Then Exit Sub
         OptionZmaxi = CType(LU, Double) * OptionUnité
     End Sub
@@ -245,12 +246,12 @@ Public Class FeuilleOptions
     Private Sub UnitéAutre_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles UnitéAutre.CheckedChanged
         ' mmUnité can only be edited while "Autre" is checked. Its current text becomes the unit
         ' as soon as the option is selected.
-        If UnitéAutre.Checked Then mmUnité.Enabled = True : OptionUnité = Numcara(mmUnité.Text) : TextBox1.Text = Caranum(OptionXmini / OptionUnité, "0.###") : TextBox2.Text = Caranum(OptionXmaxi / OptionUnité, "0.###") : TextBox3.Text = Caranum(OptionYmini / OptionUnité, "0.###") : TextBox4.Text = Caranum(OptionYmaxi / OptionUnité, "0.###") : TextBox5.Text = Caranum(OptionZmini / OptionUnité, "0.###") : TextBox6.Text = Caranum(OptionZmaxi / OptionUnité, "0.###") Else mmUnité.Enabled = False
+        If UnitéAutre.Checked Then mmUnité.Enabled = True : OptionUnité = If(Numcara(mmUnité.Text) <> 0, Numcara(mmUnité.Text), OptionUnité) : TextBox1.Text = Caranum(OptionXmini / OptionUnité, "0.###") : TextBox2.Text = Caranum(OptionXmaxi / OptionUnité, "0.###") : TextBox3.Text = Caranum(OptionYmini / OptionUnité, "0.###") : TextBox4.Text = Caranum(OptionYmaxi / OptionUnité, "0.###") : TextBox5.Text = Caranum(OptionZmini / OptionUnité, "0.###") : TextBox6.Text = Caranum(OptionZmaxi / OptionUnité, "0.###") Else mmUnité.Enabled = False
     End Sub
     Private Sub mmUnité_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mmUnité.TextChanged
         ' Only typing by the user changes the custom unit. The boxes are then redisplayed from the
         ' unchanged millimetre values.
-        If mmUnité.Modified = False Then Exit Sub
+        If mmUnité.Modified = False OrElse Numcara(mmUnité.Text) = 0 Then Exit Sub
         OptionUnité = Numcara(mmUnité.Text) : TextBox1.Text = Caranum(OptionXmini / OptionUnité, "0.###") : TextBox2.Text = Caranum(OptionXmaxi / OptionUnité, "0.###") : TextBox3.Text = Caranum(OptionYmini / OptionUnité, "0.###") : TextBox4.Text = Caranum(OptionYmaxi / OptionUnité, "0.###") : TextBox5.Text = Caranum(OptionZmini / OptionUnité, "0.###") : TextBox6.Text = Caranum(OptionZmaxi / OptionUnité, "0.###")
     End Sub
     Private Sub BoutonCouleurDéfaut_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BoutonCouleurDéfaut.Click
