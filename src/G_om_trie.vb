@@ -162,14 +162,14 @@ Partial Module ModuleGéométrie
                             If DIST < D Then D = DIST : j = Dans(i) : WtsP = "Courbe MiCô" : Où = NewOù
                         End If
                         ' Guards Points(1) and Points(Count) against an empty point list.
-                        If InStr(Quoi, "Origine") > 0 And CLT.Points.Count > 0 Then
+                        If InStr(Quoi, "Origine") > 0 AndAlso CLT.Points IsNot Nothing AndAlso CLT.Points.Count > 0 Then
                             DIST = DistPD(CLT.Points(1), DClick)
                             If DIST < D Or DIST <= Près Then
                                 D = DIST : j = Dans(i) : WtsP = "Origine"
                                 Où = CLT.Points(1)
                             End If
                         End If
-                        If InStr(Quoi, "Extrémité") > 0 And CLT.Points.Count > 0 Then
+                        If InStr(Quoi, "Extrémité") > 0 AndAlso CLT.Points IsNot Nothing AndAlso CLT.Points.Count > 0 Then
                             DIST = DistPD(CLT.Points(CLT.Points.Count), DClick)
                             If DIST < D Or DIST <= Près Then
                                 D = DIST : j = Dans(i) : WtsP = "Extrémité"
