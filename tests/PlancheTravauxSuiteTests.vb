@@ -59,6 +59,18 @@ Public Class PlancheTravauxSuiteTests
     End Sub
 
     <Fact>
+    Public Sub LeCentreDeGravitéDUnContourOuvertNAjouteAucunPoint()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        ' A single line encloses nothing: each column crosses it once and gives no span.
+        Droite(P, 0, 0, 100, 0)
+        Menu(P.MenuPoint, P.MnuPointCentreGravité)
+        Clic(P, 50, 0)
+        Touche(P, Keys.Enter)
+        Assert.Equal(0, Compte(Of Point3D)())
+    End Sub
+
+    <Fact>
     Public Sub UneFigureAssembléeSeDéplaceToutEntière()
         ToutFermer()
         Dim P As Planche = NouvellePlanche()
@@ -103,9 +115,17 @@ Public Class PlancheTravauxSuiteTests
         Dim Q As Planche = NouvellePlanche()
         ' Pasting into the project the copy came from is refused: this one takes another name.
         Sur(Sub() Fmère.Racine = "Autre")
+        ' This project already holds a figure (Lien 1).
+        Droite(Q, 0, 50, 100, 50)
+        Droite(Q, 100, 50, 0, 80)
+        Menu(Q.MnuFigure, Q.MnuAssemblerFigure)
+        Clic(Q, 50, 50) : Clic(Q, 50, 65)
+        Touche(Q, Keys.Enter)
         Menu(Q.MnuEditer, Q.MnuColler)
         Sur(Sub() Fmère.Racine = "Nouveau")
-        Assert.Equal(2, Compte(Of Droite)())
+        Assert.Equal(4, Compte(Of Droite)())
+        ' The copied line belonged to no figure, and it joins none when pasted.
+        Assert.Equal(0L, CType(Géométrie(Géométrie.Count), Droite).Lien)
     End Sub
 
     <Fact>
@@ -120,6 +140,8 @@ Public Class PlancheTravauxSuiteTests
         Clic(P, 50, 0) : Clic(P, 50, 30) : Clic(P, 130, 15)
         Dialogue(Sub() P.MnuCoteDécimales.PerformClick(), Sub(f) CType(f, EditeurNombre).Compteur.Value = 3)
         Dialogue(Sub() P.MnuCoteFlèches.PerformClick(), Sub(f) CType(f, EditeurValeur).Nombre = 5)
+        ' A size past 255 is ignored, and the arrows keep 5.
+        Dialogue(Sub() P.MnuCoteFlèches.PerformClick(), Sub(f) CType(f, EditeurValeur).Nombre = 300)
         Dialogue(Sub() P.MnuCoteTexte.PerformClick(), Sub(f) CType(f, EditeurTexteCote).TextBox1.Text = "31.5")
         Touche(P, Keys.Enter)
         Bouton(P, P.BoutonCote)
@@ -233,6 +255,32 @@ Public Class PlancheTravauxSuiteTests
         Clic(P, 0, 0)
         Assert.Equal(2, Compte(Of CourbeLT)())
         Assert.Equal(C.Points.Count, Compte(Of Point3D)())
+    End Sub
+
+    <Fact>
+    Public Sub UneTangenteNulleSaisieNeBloquePasLaCourbe()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Bouton(P, P.BoutonCourbe)
+        Clic(P, -80, 0) : Clic(P, -40, -40) : Clic(P, 0, 0) : Clic(P, 40, 40)
+        Touche(P, Keys.Enter)
+        Menu(P.MnuModifier, P.MnuModifierEditer)
+        Clic(P, -40, -40)
+        ' The handle of the incoming tangent of point 2 lies at Lieu(2) + Tangentes0(2) / 2.
+        Dim C0 As CourbeLT = Géométrie(1)
+        Dim L As Coordonnées = C0.Lieu(2), T As Coordonnées = C0.Tangentes0(2)
+        Dim Poignée As Coordonnées = SurPlanche(P, New Coordonnées(L.X + T.X / 2, L.Y + T.Y / 2, L.Z + T.Z / 2))
+        Touche(P, Keys.ShiftKey Or Keys.Shift)
+        ' The tangent is typed as (0, 0). The outgoing tangent of point 1 must not become NaN,
+        ' or Valider never returns: the click runs beside the test so that it can time out.
+        Dim Fait = Threading.Tasks.Task.Run(Sub() Clic(P, Poignée.X, Poignée.Y,
+                                                       Sub(f)
+                                                           CType(f, EditeurHV).PositionHorizontale = 0
+                                                           CType(f, EditeurHV).PositionVerticale = 0
+                                                       End Sub))
+        Assert.True(Fait.Wait(20000), "La validation de la courbe ne rend pas la main")
+        Dim C As CourbeLT = Géométrie(1)
+        Assert.DoesNotContain(C.Tangentes1.Cast(Of Coordonnées), Function(v) Double.IsNaN(v.X) OrElse Double.IsNaN(v.Y))
     End Sub
 
     <Fact>
