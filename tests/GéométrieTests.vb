@@ -94,6 +94,42 @@ Public Class GéométrieTests
     End Sub
 
     <Fact>
+    Public Sub UneRacineTripleEstUniqueEtUnNombreSeLitDansLaCultureCourante()
+        ' (x − 1)³ has the single root 1.
+        Dim R As Collection = RacineDegré3(1, -3, 3, -1)
+        Assert.Equal(1, R.Count)
+        Assert.Equal(1.0, CDbl(R(1)), 9)
+        Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Assert.Equal(12.5, Numcara("12.5"), 9)
+            Assert.Equal(12.5, Numcara("12,5"), 9)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UnCercleCoupeUneCourbeOùElleLeTraverseEtUneIsoVAAuMoinsDeuxPoints()
+        ' The first segment, at 10.5, passes 0.1 from the click but misses the circle of radius 10;
+        ' the second, at x = 5, crosses it at (5, √75).
+        Dim C As Cercle = Arc(New Coordonnées(0, 0, 0), 10)
+        Dim K As New CourbeLT(New Collection) With {.Points = New Collection}
+        K.Points.Add(New Coordonnées(-5, 10.5, 0))
+        K.Points.Add(New Coordonnées(5, 10.5, 0))
+        K.Points.Add(New Coordonnées(5, -20, 0))
+        Près(5, Math.Sqrt(75), 0, IntersectCercleCourbeLT(C, K, New Coordonnées(0, 10.4, 0)))
+        ' A patch on networks of 2 and 3 points.
+        Dim S As New SurfaceBézier(New Collection From {
+            New Collection From {New Coordonnées(0, 0, 0), New Coordonnées(10, 0, 0)},
+            New Collection From {New Coordonnées(0, 10, 0), New Coordonnées(5, 12, 0), New Coordonnées(10, 10, 0)}})
+        Assert.True(S.Valider(2, -1))
+        Dim Iso As CourbeLT = S.IsoV(0.5)
+        Assert.InRange(Iso.Points.Count, 2, Integer.MaxValue)
+        Assert.All(Iso.Points.Cast(Of Coordonnées), Sub(P) Assert.False(Double.IsNaN(P.X) Or Double.IsNaN(P.Y) Or Double.IsNaN(P.Z)))
+    End Sub
+
+    <Fact>
     Public Sub UnArcMontéDansUnMiroirCommenceAuMiroirDeSonDébut()
         Dim A As Cercle = Arc(New Coordonnées(1, 2, 3), 4, 0.3, 1.2)
         Dim Miroir(2, 2) As Double

@@ -3,7 +3,7 @@ Imports System.IO
 ''' <summary>
 ''' The rules the sheet's jobs rest on: SVG positions at a drawing scale, concentric and tangent
 ''' circles, where an edited line goes back, symbols linked to a circle, symbol picking at scale, the
-''' printed title block, the number of a vertical dimension.
+''' printed title block, the screen view after printing, the number of a vertical dimension.
 ''' </summary>
 <Collection("Programme")>
 Public Class PlancheRèglesTests
@@ -148,6 +148,24 @@ Public Class PlancheRèglesTests
         ' The scale and the title are written in the band, nothing above it.
         Assert.Contains(Enumerable.Range(Bande + 3, 20), Function(y) Noir(100, y) Or Noir(700, y))
         Assert.DoesNotContain(Enumerable.Range(5, Bande - 10), Function(y) Enumerable.Range(5, 750).Any(Function(x) Noir(x, y)))
+    End Sub
+
+    ''' <summary>
+    ''' A sheet zoomed twice with + and panned with an arrow, then printed: the screen gets back
+    ''' the view it had.
+    ''' </summary>
+    <Fact>
+    Public Sub LImpressionRendLaVueÀLEcranTelleQuElleEtait()
+        ToutFermer()
+        Dim P As Planche = NouvellePlanche()
+        Dim D As Dessin = P.Dessin1
+        Touche(P, Keys.Add)
+        Touche(P, Keys.Add)
+        Touche(P, Keys.Right)
+        Dim Avant As Double() = {D.Zoom, D.H0, D.V0, D.dH, D.dV, D.EchEcran, D.RapportGlobal}
+        D.PrintDocument1.PrintController = New VersImage
+        Dialogue(Sub() P.MnuSortieImprimante.PerformClick(), Nothing)
+        Assert.Equal(Avant, {D.Zoom, D.H0, D.V0, D.dH, D.dV, D.EchEcran, D.RapportGlobal})
     End Sub
 
     <Fact>

@@ -124,6 +124,8 @@ Public Class ProjetTests
     ''' <summary>
     ''' A hand-written MiCôPlan 3 file: one sheet, its points, lines, arcs, the six kinds of
     ''' dimension with the TypeCote values the sheets draw by, an ellipse, a curve and a text.
+    ''' A red point stays red, and a dimension between a vertical and a horizontal line is one
+    ''' of intersection (32).
     ''' </summary>
     <Fact>
     Public Sub OuvrirUnFichierMiCôPlan3()
@@ -131,21 +133,22 @@ Public Class ProjetTests
         Dim Seg As String = "0,0,50,0,0,1"
         Dim Fin As String = ",60,20,60,25,""10"",-16777216"
         File.WriteAllLines(Fichier, {"""micoplan3.1"",297,""Arial"",10,0,3,4,#TRUE#",
-            "1,10,20,-16777216",
+            "1,10,20,-65536",
             "1,0,0,100,50,0,1,-16777216,0,1",
             "1,50,50,20,0,3.14,-16777216,1,2,1,1",
-            "7",
+            "8",
             "1,0,0,10,0" & Fin,
             "2,5,5," & Seg & Fin,
             "3," & Seg & ",5,5" & Fin,
             "4," & Seg & ",1,1,0,10,50,10,0,1,2,2" & Fin,
             "4," & Seg & ",1,1,0,0,50,50,0,1,2,2" & Fin,
+            "4,0,0,0,50,0,1,1,1,0,10,50,10,0,1,2,2" & Fin,
             "5,50,50,20" & Fin,
             "6,50,50,20,0,1.5" & Fin,
             "1,100,100,0,0.5,30,0,6.28,-16777216,0,1",
             "1,3,0,0,10,10,20,0,-16777216,0,1",
             "1,""MiCô"",-16777216,""Arial"",10,0,3,30,40"})
-        Dim Types As New List(Of Byte), Natures_ As List(Of String) = Nothing, Titre As String = ""
+        Dim Types As New List(Of Byte), Natures_ As List(Of String) = Nothing, Titre As String = "", Couleur As Integer
         Sur(Sub()
                 FichiersRécents.Add(Fichier)
                 Dim T As Timer = Répondre(Sub(f) f.DialogResult = DialogResult.OK)
@@ -156,10 +159,12 @@ Public Class ProjetTests
                     If TypeOf o Is Cote Then Types.Add(CType(o, Cote).Type)
                 Next
                 Titre = Planches().Single().Dessin1.Titre
+                Couleur = CType(Géométrie(1), Point3D).Couleur.ToArgb
             End Sub)
         Assert.Equal("MiCôPlan 3", Titre)
-        Assert.Equal({"Point3D", "Droite", "Cercle", "Cote", "Cote", "Cote", "Cote", "Cote", "Cote", "Cote", "CourbeLT", "CourbeLT", "Texte"}, Natures_)
-        Assert.Equal(New Byte() {1, 2, 2, 31, 32, 41, 42}, Types)
+        Assert.Equal({"Point3D", "Droite", "Cercle", "Cote", "Cote", "Cote", "Cote", "Cote", "Cote", "Cote", "Cote", "CourbeLT", "CourbeLT", "Texte"}, Natures_)
+        Assert.Equal(New Byte() {1, 2, 2, 31, 32, 32, 41, 42}, Types)
+        Assert.Equal(Color.Red.ToArgb, Couleur)
     End Sub
 
     ''' <summary>
@@ -196,6 +201,36 @@ Public Class ProjetTests
             Assert.NotEqual("", CStr(If(p.Tag, "")))
             Assert.True(p.Dessin1.LargeurPapier > 0 And p.Dessin1.HauteurPapier > 0)
         Next
+    End Sub
+
+    ''' <summary>
+    ''' A project in a unit of 2.5 mm: Fichier > Nouveau opens on that unit, with the size shown
+    ''' in it, and Valider keeps it.
+    ''' </summary>
+    <Fact>
+    Public Sub NouveauProjetGardeUneUnitéAutre()
+        Dim Montrée As String = "", Taille As String = "", Gardée As Double, Largeur As Double
+        Dim AncienneUnité As Double = Unité
+        Sur(Sub()
+                Unité = 2.5
+                Dim T As Timer = Répondre(Sub(f)
+                                              Dim Projet As FeuilleProjet = TryCast(f, FeuilleProjet)
+                                              If Projet Is Nothing Then f.DialogResult = DialogResult.OK : Exit Sub
+                                              Montrée = If(Projet.UnitéAutre.Checked, Projet.mmUnité.Text, "")
+                                              Taille = Projet.TextBoxTaille.Text
+                                              Projet.TabControl1.SelectedTab = Projet.TabPage5
+                                              Projet.BoutonValider.PerformClick()
+                                          End Sub)
+                Fmère.MnuFichierNouveau.PerformClick()
+                T.Dispose()
+                Gardée = Unité
+                Largeur = Espace.Xmaxi
+                Unité = AncienneUnité
+            End Sub)
+        Assert.Equal(2.5, Numcara(Montrée))
+        Assert.Equal(2.5, Gardée)
+        ' The size shown, in units of 2.5 mm, is the width the project gets.
+        Assert.Equal(Numcara(Taille) * 2.5, Largeur, 6)
     End Sub
 
     ''' <summary>
