@@ -105,4 +105,29 @@ Public Class Espace3DMiCôTests
         Next
         Assert.Equal(Lieu, Origines)
     End Sub
+
+    <Fact>
+    Public Sub UneMoulureLeLongDUneCourbeMiCôVersLesXNégatifsGardeLaHauteurDuProfil()
+        Dim F As QuatreVues = Ouvrir()
+        Dim Guide As CourbeLT = Courbe(New Coordonnées(40, 10, 0), New Coordonnées(20, 10, 0), New Coordonnées(0, 10, 0))
+        Dim Sections As New List(Of Double), Attendu As New List(Of Double)
+        Sur(Sub()
+                Géométrie.Add(Guide)
+                Géométrie.Add(Ligne(40, 10, 0, 40, 10, 10))
+                Outil(F, 4)
+                F.MnuSurfaceMoulure.PerformClick()
+                ClicVue(F.VueD, 20, 10, 0)
+                ClicVue(F.VueF, 40, 10, 5)
+                For Each D As Droite In Éléments(Of Surface)().Single.Génératrices
+                    Sections.AddRange({Math.Round(D.Pt0.X, 3), Math.Round(D.Pt0.Y, 3), Math.Round(D.Pt0.Z, 3)})
+                    Sections.AddRange({Math.Round(D.Pt1.X, 3), Math.Round(D.Pt1.Y, 3), Math.Round(D.Pt1.Z, 3)})
+                Next
+            End Sub)
+        ' The guide is straight, so each section is the profile moved along it: 10 high above the
+        ' point of the lieu.
+        For Each C As Coordonnées In Guide.Lieu
+            Attendu.AddRange({C.X, C.Y, C.Z, C.X, C.Y, C.Z + 10})
+        Next
+        Assert.Equal(Attendu, Sections)
+    End Sub
 End Class

@@ -100,6 +100,39 @@ Public Class Espace3DTravauxTests
     End Sub
 
     <Fact>
+    Public Sub IntersectionDUnPlanAvecUneSurfaceMiCôEtUneSurfaceDeBézierGardeLesDeuxCourbes()
+        Dim F As QuatreVues = Ouvrir()
+        Dim Courbes As New List(Of CourbeLT)
+        Sur(Sub()
+                Géométrie.Add(Nappe())
+                Dim Réseaux As New Collection
+                For Y As Integer = 0 To 20 Step 10
+                    Réseaux.Add(New Collection From {New Coordonnées(60, Y, 0), New Coordonnées(70, Y, 5), New Coordonnées(80, Y, 0)})
+                Next
+                Dim SB As New SurfaceBézier(Réseaux)
+                SB.Valider()
+                SB.Visible = True
+                Géométrie.Add(SB)
+                ' The plane passes between the nodes of both grids.
+                Dim Pl As New Plan(New Coordonnées(0, 13, 0), New Vecteur(0, 1, 0))
+                Pl.Visible = True
+                Géométrie.Add(Pl)
+                Outil(F, 3)
+                F.MnuCourbeIntersection.PerformClick()
+                ' Both surfaces are picked at a node of their grid, then the plane.
+                ClicVue(F.VueD, 20, 20, 10)
+                ClicVue(F.VueD, 70, 10, 2.5)
+                ClicVue(F.VueF, Coin(Pl))
+                Courbes = Éléments(Of CourbeLT)()
+            End Sub)
+        ' One curve on each surface, both in the plane.
+        Assert.Equal(2, Courbes.Count)
+        Assert.Contains(Courbes, Function(C) C.Lieu.Cast(Of Coordonnées).All(Function(Q) Q.X <= 40))
+        Assert.Contains(Courbes, Function(C) C.Lieu.Cast(Of Coordonnées).All(Function(Q) Q.X >= 60))
+        Assert.All(Courbes, Sub(C) Assert.All(C.Lieu.Cast(Of Coordonnées), Sub(Q) Assert.Equal(13, Q.Y, 6)))
+    End Sub
+
+    <Fact>
     Public Sub SurfaceParSesCourbesPuisRévolution()
         Dim F As QuatreVues = Ouvrir()
         Dim Surfaces As New List(Of Surface)
@@ -116,12 +149,17 @@ Public Class Espace3DTravauxTests
                 Géométrie.Add(Ligne(0, 0, 0, 10, 40, 0))
                 F.MnuSurfaceRévolution.PerformClick()
                 ClicVue(F.VueD, -20, 30, 0)
+                ' A click beside everything, then on the axis again, picks no profile: the axis
+                ' stays out of the profile pick.
+                ClicVue(F.VueD, 30, -30, 0)
+                ClicVue(F.VueD, -20, 10, 0)
                 ClicVue(F.VueD, 5, 20, 0)
                 Surfaces = Éléments(Of Surface)()
             End Sub)
         Assert.Equal(2, Surfaces.Count)
         Assert.Equal(2, Surfaces(0).Génératrices.Count)
         Assert.Equal(25, Surfaces(1).Génératrices.Count)
+        Assert.Equal(10, CType(Surfaces(1).Génératrices(1), Droite).Pt1.X, 6)
     End Sub
 
     <Fact>
@@ -247,6 +285,27 @@ Public Class Espace3DTravauxTests
         Assert.Equal(Attendu.X, Obtenu.X, 6)
         Assert.Equal(Attendu.Y, Obtenu.Y, 6)
         Assert.Equal(Attendu.Z, Obtenu.Z, 6)
+    End Sub
+
+    <Fact>
+    Public Sub LInverseDUneHomothétieDeRapportUnLaisseLesPointsEnPlace()
+        Dim F As QuatreVues = Ouvrir()
+        Dim Obtenu As Coordonnées
+        Sur(Sub()
+                Déplacements = New Collection
+                Géométrie.Add(P(20, 0, 0))
+                F.MnuDep.PerformSelect()
+                F.MnuDepHomothétie.PerformClick()
+                Répondre(Valeur(1))
+                ClicVue(F.VueD, 20, 0, 0)
+                F.MnuDep.PerformSelect()
+                F.MnuDepInverse.PerformClick()
+                Obtenu = Déplace(New Coordonnées(3, 4, 5), Déplacement1.Matrice, Déplacement1.Vecteur)
+            End Sub)
+        Assert.Equal(2, Déplacements.Count)
+        Assert.Equal(3, Obtenu.X, 6)
+        Assert.Equal(4, Obtenu.Y, 6)
+        Assert.Equal(5, Obtenu.Z, 6)
     End Sub
 
     <Fact>
