@@ -1,5 +1,0 @@
-Partial Public Class Planche
-    Inherits System.Windows.Forms.Form
-
-
-End Class
