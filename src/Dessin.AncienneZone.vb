@@ -18,7 +18,7 @@ Partial Public Class Dessin
         Dim Pinceau As New SolidBrush(Zn.Couleur)
         ' Only the alpha changes, taken from Transparence; FromArgb throws if it is outside 0 to
         ' 255.
-        Pinceau.Color = Color.FromArgb(CInt(Zn.Transparence), CInt(Pinceau.Color.R), CInt(Pinceau.Color.G), CInt(Pinceau.Color.B))
+        Pinceau.Color = Color.FromArgb(Zn.Transparence, Pinceau.Color.R, Pinceau.Color.G, Pinceau.Color.B)
         Dim Chemin As New GraphicsPath
         ' Starting at the origin means the first piece is oriented by whichever of its ends is
         ' nearer (0, 0).

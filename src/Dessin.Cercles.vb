@@ -35,7 +35,7 @@ Partial Public Class Dessin
                 If Graphique.PageUnit = GraphicsUnit.Millimeter Then
                     ' GDI+ dash lengths are multiples of the pen width, so dividing by the width
                     ' keeps the dash size fixed whatever the pen thickness.
-                    b(jj) = CSng(Crc.Style(jj) / crayon.Width)
+                    b(jj) = Crc.Style(jj) / crayon.Width
                 Else
                     b(jj) = CSng(EchEcran * Crc.Style(jj) * Zoom)
                     If crayon.Width > 1 Then
@@ -189,7 +189,7 @@ sortie1:
             Dim jj As Integer
             For jj = 0 To UBound(Crc.Style)
                 If Graphique.PageUnit = GraphicsUnit.Millimeter Then
-                    b(jj) = CSng(Crc.Style(jj) / crayon.Width)
+                    b(jj) = Crc.Style(jj) / crayon.Width
                 Else
                     b(jj) = CSng(EchEcran * Crc.Style(jj) * Zoom)
                     If crayon.Width > 1 Then

@@ -35,12 +35,12 @@ Partial Public Class Dessin
                 If Graphique.PageUnit = GraphicsUnit.Millimeter Then
                     ' GDI+ dash lengths are multiples of the pen width. Dividing by the width
                     ' keeps each dash at its stored length on a millimetre page.
-                    Style(i) = CType(Drt.Style(i) / Pinceau.Width, Single)
+                    Style(i) = Drt.Style(i) / Pinceau.Width
                 Else
                     Style(i) = EchEcran * Drt.Style(i) * Zoom
                     ' Widths of 1 or less are not divided out, so the scaled lengths act directly
                     ' as multiples.
-                    If Pinceau.Width > 1 Then Style(i) = CType(Style(i) / Pinceau.Width, Single)
+                    If Pinceau.Width > 1 Then Style(i) = Style(i) / Pinceau.Width
                 End If
             Next
             Pinceau.DashPattern = (Style)
@@ -228,10 +228,10 @@ Partial Public Class Dessin
             Dim Style(UBound(Bzr.Style)) As Single
             For i As Integer = 0 To UBound(Bzr.Style)
                 If graphique.PageUnit = GraphicsUnit.Millimeter Then
-                    Style(i) = CType(Bzr.Style(i) / Pinceau.Width, Single)
+                    Style(i) = Bzr.Style(i) / Pinceau.Width
                 Else
                     Style(i) = EchEcran * Bzr.Style(i) * Zoom
-                    If Pinceau.Width > 1 Then Style(i) = CType(Style(i) / Pinceau.Width, Single)
+                    If Pinceau.Width > 1 Then Style(i) = Style(i) / Pinceau.Width
                 End If
             Next
             Pinceau.DashPattern = (Style)
@@ -361,10 +361,10 @@ Partial Public Class Dessin
             Dim Style(UBound(CLT.Style)) As Single
             For i As Integer = 0 To UBound(CLT.Style)
                 If graphique.PageUnit = GraphicsUnit.Millimeter Then
-                    Style(i) = CType(CLT.Style(i) / Pinceau.Width, Single)
+                    Style(i) = CLT.Style(i) / Pinceau.Width
                 Else
                     Style(i) = EchEcran * CLT.Style(i) * Zoom
-                    If Pinceau.Width > 1 Then Style(i) = CType(Style(i) / Pinceau.Width, Single)
+                    If Pinceau.Width > 1 Then Style(i) = Style(i) / Pinceau.Width
                 End If
             Next
             Pinceau.DashPattern = (Style)

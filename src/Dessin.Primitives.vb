@@ -62,7 +62,7 @@ Partial Public Class Dessin
         If Stylo.Width < rx Then
             ' Angles are negated and turned into degrees because the Y axis is flipped and DrawArc
             ' measures clockwise.
-            Graphique.DrawArc(Stylo, CSng(Xc), CSng(Yc), CSng(rx), CSng(ry), CSng(-(Arc.Alpha0 * 180 / Math.PI)), CSng(-((Arc.Alpha1 - Arc.Alpha0) * 180 / Math.PI)))
+            Graphique.DrawArc(Stylo, Xc, Yc, rx, ry, CSng(-(Arc.Alpha0 * 180 / Math.PI)), CSng(-((Arc.Alpha1 - Arc.Alpha0) * 180 / Math.PI)))
         End If
     End Sub
     Private Sub DessineTexte(ByVal Texte1 As String, ByVal Texte2 As String, ByVal Position As ModuleGéométrie.Coordonnées, ByVal Police As System.Drawing.Font,

@@ -29,7 +29,7 @@ Partial Public Class Planche
 
         'Vérification : pas d'élément cote-texte-zone-symbole
         Dim Traité As Boolean = False
-        Me.ContextMenu = CType(Nothing, ContextMenu)
+        Me.ContextMenu = Nothing
 
         ' Only elements whose Tag equals this sheet's Tag count. The match is on full type-name
         ' strings, so a renamed class or namespace would let the check pass.
@@ -162,7 +162,7 @@ Partial Public Class Planche
 #Region "Pull down Modifier"
     Private Sub MnuModifier_Select(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuModifier.Select
         MenuInitialise()
-        Me.ContextMenu = CType(Nothing, ContextMenu)
+        Me.ContextMenu = Nothing
         Me.HelpProvider1.SetHelpKeyword(Me, "Modifier un dessin")
     End Sub
 #End Region

@@ -224,14 +224,14 @@ Partial Public Class Planche
         ' and the click point as item 4. Item 4 is only read when Count > 3. A click closer than
         ' Près to that stored point switches to editing the link instead of placing the symbol.
         If Not Symbole1.LienRéférent Is Nothing Then
-            If Symbole1.LienRéférent(1) And CBool(Symbole1.LienRéférent.Count > 3) AndAlso _
+            If Symbole1.LienRéférent(1) And (Symbole1.LienRéférent.Count > 3) AndAlso _
                 (DistPP(Pu, CType(Symbole1.LienRéférent(4), Coordonnées)) < Près) Then
                 Mode = "Edit lien référent"
                 Return
             End If
         End If
         If Not Symbole1.LienPrincipal Is Nothing Then
-            If Symbole1.LienPrincipal(1) And CBool(Symbole1.LienPrincipal.Count > 3) AndAlso _
+            If Symbole1.LienPrincipal(1) And (Symbole1.LienPrincipal.Count > 3) AndAlso _
                 (DistPP(Pu, CType(Symbole1.LienPrincipal(4), Coordonnées)) < Près) Then
                 Mode = "Edit lien principal"
                 Return
@@ -268,7 +268,7 @@ Partial Public Class Planche
                         If Symbole1.LienRéférent.Count > 1 Then
                             ' A link with its flag set and only 2 items has no element yet. The
                             ' found line becomes item 3 and the click point becomes item 4.
-                            If Symbole1.LienRéférent(1) And CBool(Symbole1.LienRéférent.Count = 2) Then
+                            If Symbole1.LienRéférent(1) And (Symbole1.LienRéférent.Count = 2) Then
                                 Symbole1.LienRéférent.Add(Dr)
                                 Symbole1.LienRéférent.Add(Pm)
                                 Voir(Géométrie(Rep))
@@ -277,7 +277,7 @@ Partial Public Class Planche
                             End If
                             ' The same line is already linked, so only the stored click point
                             ' (item 4) is replaced.
-                            If Symbole1.LienRéférent(1) And CBool(Symbole1.LienRéférent.Count >= 4) And _
+                            If Symbole1.LienRéférent(1) And (Symbole1.LienRéférent.Count >= 4) And _
                                 Dr.Equals(Symbole1.LienRéférent(3)) Then
                                 Symbole1.LienRéférent.Remove(4)
                                 Symbole1.LienRéférent.Add(Pm, , 4)
@@ -291,14 +291,14 @@ Partial Public Class Planche
 
                     If Not Symbole1.LienPrincipal Is Nothing Then
                         If Symbole1.LienPrincipal.Count > 1 Then
-                            If Symbole1.LienPrincipal(1) And CBool(Symbole1.LienPrincipal.Count = 2) Then
+                            If Symbole1.LienPrincipal(1) And (Symbole1.LienPrincipal.Count = 2) Then
                                 Symbole1.LienPrincipal.Add(Dr)
                                 Symbole1.LienPrincipal.Add(Pm)
                                 Voir(Géométrie(Rep))
                                 Mode = "Edit lien principal"
                                 Return
                             End If
-                            If Symbole1.LienPrincipal(1) And CBool(Symbole1.LienPrincipal.Count >= 4) And _
+                            If Symbole1.LienPrincipal(1) And (Symbole1.LienPrincipal.Count >= 4) And _
                                 Dr.Equals(Symbole1.LienPrincipal(3)) Then
                                 Symbole1.LienPrincipal.Remove(4)
                                 Symbole1.LienPrincipal.Add(Pm, , 4)
@@ -366,14 +366,14 @@ Partial Public Class Planche
                 Case "HV"
                     If Not Symbole1.LienRéférent Is Nothing Then
                         If Symbole1.LienRéférent.Count > 1 Then
-                            If Symbole1.LienRéférent(1) And CBool(Symbole1.LienRéférent.Count = 2) Then
+                            If Symbole1.LienRéférent(1) And (Symbole1.LienRéférent.Count = 2) Then
                                 Symbole1.LienRéférent.Add(Cr)
                                 Symbole1.LienRéférent.Add(Pm)
                                 Voir(Géométrie(Rep))
                                 Mode = "Edit lien référent"
                                 Return
                             End If
-                            If Symbole1.LienRéférent(1) And CBool(Symbole1.LienRéférent.Count >= 4) And _
+                            If Symbole1.LienRéférent(1) And (Symbole1.LienRéférent.Count >= 4) And _
                                 Cr.Equals(Symbole1.LienRéférent(3)) Then
                                 Symbole1.LienRéférent.Remove(4)
                                 Symbole1.LienRéférent.Add(Pm, , 4)
@@ -386,14 +386,14 @@ Partial Public Class Planche
 
                     If Not Symbole1.LienPrincipal Is Nothing Then
                         If Symbole1.LienPrincipal.Count > 1 Then
-                            If Symbole1.LienPrincipal(1) And CBool(Symbole1.LienPrincipal.Count = 2) Then
+                            If Symbole1.LienPrincipal(1) And (Symbole1.LienPrincipal.Count = 2) Then
                                 Symbole1.LienPrincipal.Add(Cr)
                                 Symbole1.LienPrincipal.Add(Pm)
                                 Voir(Géométrie(Rep))
                                 Mode = "Edit lien principal"
                                 Return
                             End If
-                            If Symbole1.LienPrincipal(1) And CBool(Symbole1.LienPrincipal.Count >= 4) And _
+                            If Symbole1.LienPrincipal(1) And (Symbole1.LienPrincipal.Count >= 4) And _
                                 Cr.Equals(Symbole1.LienPrincipal(3)) Then
                                 Symbole1.LienPrincipal.Remove(4)
                                 Symbole1.LienPrincipal.Add(Pm, , 4)
@@ -424,9 +424,9 @@ Partial Public Class Planche
             EntitésSélectionnées = New Collection
             Voir(Symbole1)
             AfficheInfoBulle("Valier: RETURN")
-            If Symbole1.LienRéférent(1) And CBool(Symbole1.LienRéférent.Count = 2) Then
+            If Symbole1.LienRéférent(1) And (Symbole1.LienRéférent.Count = 2) Then
                 AfficheInfoBulle("Elément géométrique lié au symbole")
-            ElseIf Symbole1.LienPrincipal(1) And CBool(Symbole1.LienPrincipal.Count = 2) Then
+            ElseIf Symbole1.LienPrincipal(1) And (Symbole1.LienPrincipal.Count = 2) Then
                 AfficheInfoBulle("Référence")
             End If
         End If
