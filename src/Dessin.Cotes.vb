@@ -12,7 +12,7 @@ Partial Public Class Dessin
 #Region "Sous-programmes privés"
     ''' <summary>
     ''' Draws one dimension according to Cte.Type: the dimension line, its extension lines, arrows
-    ''' and the label. Cases 31, 32, 33, 41 and 42 are matched by number, not by an IdCote name.
+    ''' and the label. Cases 31, 32, 41 and 42 are matched by their TypeCote name, and 33, which has none, by number.
     ''' </summary>
     Private Sub DessineCote(ByVal Cte As ModuleGéométrie.Cote, ByVal Graphique As System.Drawing.Graphics)
         Dim DPerp As New Droite(0, 1)
@@ -255,7 +255,7 @@ Partial Public Class Dessin
                 End If
             ' The dimension line joins the text point's feet on DroiteA and DroiteB, so it crosses
             ' the gap between the two lines through the label.
-            Case 31 'IntervalleV2.Cote.Type.VV
+            Case TypeCote.CoteParallèle 'IntervalleV2.Cote.Type.VV
                 'Droites supports
                 DPerp.Pt0 = Cte.DroiteA(Cte.DroiteA.Upoint(Cte.PointTexte.Coor))
                 DPerp.Pt1 = Cte.DroiteB(Cte.DroiteB.Upoint(Cte.PointTexte.Coor))
@@ -306,7 +306,7 @@ Partial Public Class Dessin
                     DessineTexte(Format(Cte.Valeur / Unité, Cte.Format), "", Cte.PointTexte.Coor, Cte.Police, Graphique, Cte.Couleur, 0, False, False)
                 End If
             ' The arc is centred where the two lines meet and passes through the text point.
-            Case 32 'IntervalleV2.Cote.Type.AngleSecteur
+            Case TypeCote.CoteIntersection 'IntervalleV2.Cote.Type.AngleSecteur
                 Centre = New Point3D(IntersectionDroites2D(Cte.DroiteA, Cte.DroiteB))
                 ArcCote.Vecteur = New Vecteur(Centre.X, Centre.Y, Centre.Z)
                 ArcCote.Rayon = DistPP(ArcCote.Centre.Coor, Cte.PointTexte.Coor)
@@ -456,7 +456,7 @@ Partial Public Class Dessin
                 End If
             ' This draws a full diameter. Pt1 is the circle point at the label's angle, and Pt0 is
             ' 2*Rayon further along through the centre.
-            Case 41 'IntervalleV2.Cote.Type.RayonCercle
+            Case TypeCote.CoteRayonD 'IntervalleV2.Cote.Type.RayonCercle
                 DPerp.Pt0 = Cte.PointTexte.Coor
                 DPerp.Pt1 = Cte.Cercle.PointAlpha(Cte.Cercle(Cte.PointTexte.Coor))
                 DPerp.u0 = 0
@@ -483,7 +483,7 @@ Partial Public Class Dessin
                     ' The prefix character and the formatted value are passed as separate texts.
                     DessineTexte(Chr(216) & " ", Format(Cte.Valeur / Unité, Cte.Format), Cte.PointTexte.Coor, Cte.Police, Graphique, Cte.Couleur, 0, False, False)
                 End If
-            Case 42 'IntervalleV2.Cote.Type.RayonArc
+            Case TypeCote.CoteRayonA 'IntervalleV2.Cote.Type.RayonArc
                 ' When the label's angle lies within the arc, in either angle order, the radius
                 ' points toward the label. Otherwise the negative length flips the radius to the
                 ' opposite side.

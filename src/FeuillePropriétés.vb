@@ -205,7 +205,7 @@ Public Class FeuillePropriétés
                 Select Case Cote1.Type
                 ' Codes 1, 11 and 12 share the point-to-point handling. The calculated value is
                 ' the straight distance between PointA and PointB.
-                Case 1, 11, 12 'cote entre deux points: PointA-PointB
+                Case IdCote.absolue, IdCote.Abscisse, IdCote.ordonnée 'cote entre deux points: PointA-PointB
                     Texte = vbCr & "COTE: DISTANCE ENTRE DEUX POINTS" & vbCr
                     ' A custom text takes precedence over Valeur. If it contains "absolu", only
                     ' the part before that marker is shown, so "25 absolu" shows "25 ". Any other
@@ -229,7 +229,7 @@ Public Class FeuillePropriétés
                     'valeur calculée
                     Texte += vbCr & "Valeur calculée:    " & Format(DistPP(Cote1.PointA.Coor, Cote1.PointB.Coor) / Unité, Cote1.Format & "####")
                     Texte += vbCr & "(Unité de mesure : " & UnitéMesure & ")"
-                Case 2 'cote entre un point et une droite: PointA-DroiteB
+                Case IdCote.Rayon 'cote entre un point et une droite: PointA-DroiteB
                     Texte = vbCr & "COTE ENTRE UN POINT ET UNE DROITE" & vbCr
                     If Cote1.Text <> "" Then
                         'il y a une valeur particulière affichée
@@ -245,7 +245,7 @@ Public Class FeuillePropriétés
                     'valeur calculée
                     Texte += vbCr & "Valeur calculée:    " & Format(DistPD(Cote1.PointA.Coor, Cote1.DroiteA) / Unité, Cote1.Format & "####")
                     Texte += vbCr & "(Unité de mesure : " & UnitéMesure & ")"
-                Case 31 'cote entre 2 droites parallèles
+                Case TypeCote.CoteParallèle 'cote entre 2 droites parallèles
                     Texte = vbCr & "COTE ENTRE DEUX DROITES PARALLELES" & vbCr
                     If Cote1.Text <> "" Then
                         'il y a une valeur particulière affichée
@@ -264,7 +264,7 @@ Public Class FeuillePropriétés
                 ' Angular dimensions show no calculated value and no unit line. Valeur is
                 ' formatted without dividing by Unité, because an angle does not depend on the
                 ' length unit.
-                Case 32 'cote angulaire entre 2 droites
+                Case TypeCote.CoteIntersection 'cote angulaire entre 2 droites
                     Texte = vbCr & "COTE ANGULAIRE ENTRE DEUX DROITES" & vbCr
                     If Cote1.Text <> "" Then
                         'il y a une valeur particulière affichée
@@ -290,7 +290,7 @@ Public Class FeuillePropriétés
                     Else 'valeur affichée selon le format de la cote
                         Texte += vbCr & "Valeur affichée:    " & Format(Cote1.Valeur, Cote1.Format)
                     End If
-                Case 41 'cote de diamètre d'un cercle
+                Case TypeCote.CoteRayonD 'cote de diamètre d'un cercle
                     Texte = vbCr & "COTE: DIAMETRE D'UN CERCLE" & vbCr
                     If Cote1.Text <> "" Then
                         'il y a une valeur particulière affichée
@@ -306,7 +306,7 @@ Public Class FeuillePropriétés
                     'valeur calculée
                     Texte += vbCr & "Valeur calculée:    " & Format(Cote1.Cercle.Rayon * 2 / Unité, Cote1.Format & "####")
                     Texte += vbCr & "(Unité de mesure : " & UnitéMesure & ")"
-                Case 42 'cote de rayon d'un cercle
+                Case TypeCote.CoteRayonA 'cote de rayon d'un cercle
                     Texte = vbCr & "COTE: RAYON D'UN ARC DE CERCLE" & vbCr
                     If Cote1.Text <> "" Then
                         'il y a une valeur particulière affichée

@@ -107,7 +107,7 @@ Module ModuleGlobal
     ''' decimal separator is the current culture's.
     ''' </summary>
     Public FormatCote As String = "0.##"
-    Public OrientationCote As Byte = 1
+    Public OrientationCote As Byte = IdCote.absolue
 
     ''' <summary>
     ''' Most recent file first and one-based, as in every Collection. RécentsUpdate keeps it free of

@@ -113,7 +113,7 @@ Partial Public Class Planche
             ElseIf Cote1.PointA.Visible = True And Cote1.DroiteA.Visible = True Then
                 ' Cote entre un point et une droite
 
-                Cote1.Type = 2
+                Cote1.Type = IdCote.Rayon
 
             ElseIf Cote1.DroiteA.Visible = True And Cote1.DroiteB.Visible = True Then
                 ' Cote entre deux droites (distance ou angle)
@@ -127,11 +127,11 @@ Partial Public Class Planche
                 ' of both lines. A result near zero means parallel lines, measured as a distance.
                 If Vect3.Longueur < 0.000001 Then  ' cote de distance entre deux droites
 
-                    Cote1.Type = 31
+                    Cote1.Type = TypeCote.CoteParallèle
 
                 Else    ' cote d'angle
 
-                    Cote1.Type = 32
+                    Cote1.Type = TypeCote.CoteIntersection
 
                 End If
 
@@ -142,11 +142,11 @@ Partial Public Class Planche
                 ' diameter. Anything shorter is an arc and gets a radius.
                 If Math.Abs(Cote1.Cercle.Alpha1 - Cote1.Cercle.Alpha0) >= 6.283185207179586 Then ' cote de diamètre d'un cercle
 
-                    Cote1.Type = 41
+                    Cote1.Type = TypeCote.CoteRayonD
 
                 Else    ' cote de rayon
 
-                    Cote1.Type = 42
+                    Cote1.Type = TypeCote.CoteRayonA
 
                 End If
 
@@ -160,7 +160,7 @@ Partial Public Class Planche
         ' Définition du point texte de la cote
         ' ------------------------------------
 
-        If Cote1.Type = 1 Or Cote1.Type = 11 Or Cote1.Type = 12 Then  ' cote de distance entre deux points
+        If Cote1.Type = IdCote.absolue Or Cote1.Type = IdCote.Abscisse Or Cote1.Type = IdCote.ordonnée Then  ' cote de distance entre deux points
 
             If Defpoint(X, Y, Z, H, V) = True Then
 
@@ -172,7 +172,7 @@ Partial Public Class Planche
 
                     Cote1.PointCote.Visible = True
 
-                    If Cote1.Type = 1 Then    ' cote oblique
+                    If Cote1.Type = IdCote.absolue Then    ' cote oblique
 
                         Dim Vecta As New Vecteur(Cote1.PointA, Cote1.PointB)
                         Dim Vectb As New Vecteur(Cote1.PointA, Cote1.PointTexte)
@@ -201,12 +201,12 @@ Partial Public Class Planche
 
                         Cote1.PointTexte.Z = Dessin1.Profondeur
 
-                    ElseIf Cote1.Type = 11 Then ' Cote horizontale
+                    ElseIf Cote1.Type = IdCote.Abscisse Then ' Cote horizontale
 
                         Cote1.PointTexte.X = (Cote1.PointA.X + Cote1.PointB.X) / 2
 
 
-                    ElseIf Cote1.Type = 12 Then ' Cote verticale
+                    ElseIf Cote1.Type = IdCote.ordonnée Then ' Cote verticale
 
                         Cote1.PointTexte.Y = (Cote1.PointA.Y + Cote1.PointB.Y) / 2
 
@@ -221,17 +221,17 @@ Partial Public Class Planche
                 If Cote1.Text = "" Or IsNumeric(Cote1.Text) Then
 
 
-                    If Cote1.Type = 1 Then    ' cote oblique
+                    If Cote1.Type = IdCote.absolue Then    ' cote oblique
                         Cote1.Valeur = DistPP(Cote1.PointA.Coor, Cote1.PointB.Coor)
                         Cote1.Format = FormatCote
 
-                    ElseIf Cote1.Type = 11 Then ' Cote horizontale
+                    ElseIf Cote1.Type = IdCote.Abscisse Then ' Cote horizontale
 
                         Cote1.Valeur = Math.Abs(Cote1.PointB.X - Cote1.PointA.X)
                         Cote1.Format = FormatCote
 
 
-                    ElseIf Cote1.Type = 12 Then ' Cote verticale
+                    ElseIf Cote1.Type = IdCote.ordonnée Then ' Cote verticale
 
                         Cote1.Valeur = Math.Abs(Cote1.PointB.Y - Cote1.PointA.Y)
                         Cote1.Format = FormatCote
@@ -246,7 +246,7 @@ Partial Public Class Planche
             End If
 
 
-        ElseIf Cote1.Type = 2 Then        ' cote entre un point et une droite
+        ElseIf Cote1.Type = IdCote.Rayon Then        ' cote entre un point et une droite
             If Defpoint(X, Y, Z, H, V) = True Then
 
                 Cote1.PointTexte = New Point3D(H, V, Dessin1.Profondeur)
@@ -256,7 +256,7 @@ Partial Public Class Planche
 
             End If
 
-        ElseIf Cote1.Type = 31 Then        ' cote de distance entre deux droites
+        ElseIf Cote1.Type = TypeCote.CoteParallèle Then        ' cote de distance entre deux droites
             If Defpoint(X, Y, Z, H, V) = True Then
 
                 Cote1.PointTexte = New Point3D(H, V, Dessin1.Profondeur)
@@ -269,7 +269,7 @@ Partial Public Class Planche
 
             End If
 
-        ElseIf Cote1.Type = 32 Then        ' cote d'angle entre deux droites
+        ElseIf Cote1.Type = TypeCote.CoteIntersection Then        ' cote d'angle entre deux droites
             If Defpoint(X, Y, Z, H, V) = True Then
 
                 ' PointCote is fixed on the first placement and picks the angle sector. Later
@@ -328,7 +328,7 @@ Partial Public Class Planche
 
             End If
 
-        ElseIf Cote1.Type = 41 Then        ' cote de diamètre d'un cercle
+        ElseIf Cote1.Type = TypeCote.CoteRayonD Then        ' cote de diamètre d'un cercle
 
             If Defpoint(X, Y, Z, H, V) = True Then
 
@@ -337,7 +337,7 @@ Partial Public Class Planche
 
             End If
 
-        ElseIf Cote1.Type = 42 Then        ' cote de rayon d'un cercle
+        ElseIf Cote1.Type = TypeCote.CoteRayonA Then        ' cote de rayon d'un cercle
 
             If Defpoint(X, Y, Z, H, V) = True Then
 
@@ -368,8 +368,8 @@ Partial Public Class Planche
 
     Private Sub MnuCoteVerticale_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuCoteVerticale.Click
         ' Remembered so the next two-point dimension starts vertical.
-        OrientationCote = 12
-        Cote1.Type = 12
+        OrientationCote = IdCote.ordonnée
+        Cote1.Type = IdCote.ordonnée
         Cote1.Valeur = Math.Abs(Cote1.PointB.Y - Cote1.PointA.Y)
 
         If EntitésSélectionnées.Count > 0 Then
@@ -387,8 +387,8 @@ Partial Public Class Planche
     End Sub
 
     Private Sub MnuCoteHorizontale_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuCoteHorizontale.Click
-        OrientationCote = 11
-        Cote1.Type = 11
+        OrientationCote = IdCote.Abscisse
+        Cote1.Type = IdCote.Abscisse
         Cote1.Valeur = Math.Abs(Cote1.PointB.X - Cote1.PointA.X)
 
         If EntitésSélectionnées.Count > 0 Then
@@ -403,8 +403,8 @@ Partial Public Class Planche
     End Sub
 
     Private Sub MnuCoteOblique_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuCoteOblique.Click
-        OrientationCote = 1
-        Cote1.Type = 1
+        OrientationCote = IdCote.absolue
+        Cote1.Type = IdCote.absolue
         Cote1.Valeur = DistPP(Cote1.PointA.Coor, Cote1.PointB.Coor)
 
         If EntitésSélectionnées.Count > 0 Then
@@ -551,23 +551,23 @@ Partial Public Class Planche
 
         ' The menu disables the orientation already in use.
         Select Case OrientationCote
-            Case 1
+            Case IdCote.absolue
                 MnuCoteOblique.Enabled = False
                 MnuCoteHorizontale.Enabled = True
                 MnuCoteVerticale.Enabled = True
 
-            Case 11
+            Case IdCote.Abscisse
                 MnuCoteOblique.Enabled = True
                 MnuCoteHorizontale.Enabled = False
                 MnuCoteVerticale.Enabled = True
-            Case 12
+            Case IdCote.ordonnée
                 MnuCoteOblique.Enabled = True
                 MnuCoteHorizontale.Enabled = True
                 MnuCoteVerticale.Enabled = False
 
         End Select
 
-        If Cote1.Type = 32 Or Cote1.Type = 33 Then
+        If Cote1.Type = TypeCote.CoteIntersection Or Cote1.Type = 33 Then
             MnuCoteComplément.Visible = True
         Else
             MnuCoteComplément.Visible = False
@@ -577,10 +577,10 @@ Partial Public Class Planche
 
     Private Sub MnuCoteComplément_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuCoteComplément.Click
 
-        If Cote1.Type = 32 Then
+        If Cote1.Type = TypeCote.CoteIntersection Then
             Cote1.Type = 33
         ElseIf Cote1.Type = 33 Then
-            Cote1.Type = 32
+            Cote1.Type = TypeCote.CoteIntersection
         End If
 
         ' Toggles between the two sides of a full turn. 60 becomes 300, and applying it twice

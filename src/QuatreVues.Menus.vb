@@ -105,14 +105,14 @@ Partial Public Class QuatreVues
                 Me.Refresh()
             Case "Editer Droite Down"
                 Select Case TypEdit
-                    Case 0
+                    Case Point_Origine_Droite
                         If Vue.Matrice(0, 0) <> 0 Or Vue.Matrice(0, 1) <> 0 Then Droite1.Pt0.X = X
                         If Vue.Matrice(1, 0) <> 0 Or Vue.Matrice(1, 1) <> 0 Then Droite1.Pt0.Y = Y
                         If Vue.Matrice(2, 0) <> 0 Or Vue.Matrice(2, 1) <> 0 Then Droite1.Pt0.Z = Z
                         ' Moving an end resets the parameter range to the full segment: u0 = 0
                         ' here and u1 = 1 below.
                         Droite1.u0 = 0
-                    Case 1
+                    Case Point_Extrémité_Droite
                         If Vue.Matrice(0, 0) <> 0 Or Vue.Matrice(0, 1) <> 0 Then Droite1.Pt1.X = X
                         If Vue.Matrice(1, 0) <> 0 Or Vue.Matrice(1, 1) <> 0 Then Droite1.Pt1.Y = Y
                         If Vue.Matrice(2, 0) <> 0 Or Vue.Matrice(2, 1) <> 0 Then Droite1.Pt1.Z = Z
