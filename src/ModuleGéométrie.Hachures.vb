@@ -112,8 +112,7 @@ Partial Module ModuleGéométrie
     Sub Hachure(ByVal Drt As Droite, ByVal Contour As Collection, ByVal Dess1 As Dessin, IDfigure As Long)
         Dim inter As New Collection
         For Each Elt In Contour
-            Dim Ty As String = Elt.GetType.ToString
-            Select Case Ty
+            Select Case Elt.GetType.ToString
                 ' Type names contain the namespace and a "+" for the type nested in the module. If
                 ' either is renamed, the element no longer matches and is skipped silently.
                 Case "Vallevo.ModuleGéométrie+Droite"

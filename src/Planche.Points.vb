@@ -119,8 +119,7 @@ Partial Public Class Planche
             V = Éditeur.PositionVerticale
             ' H and V are view coordinates; the point takes the drawing's current depth and goes
             ' through the view matrix before it is stored in Géométrie.
-            Dim Aléat As Coordonnées = Replace(New Coordonnées(H, V, Dessin1.Profondeur), Dessin1.Matrice, Nothing)
-            Point1 = New Point3D(Aléat)
+            Point1 = New Point3D(Replace(New Coordonnées(H, V, Dessin1.Profondeur), Dessin1.Matrice, Nothing))
             Géométrie.Add(Point1)
             Point1 = Nothing
             PetitPoucet()

@@ -69,22 +69,19 @@ Partial Public Class Planche
 
             Select Case Obj.GetType.ToString
                 Case "Vallevo.ModuleGéométrie+Droite"
-                    Dim Drt As Droite = Obj
-                    Droite1 = Drt
+                    Droite1 = Obj
                     Tmp = Droite1.MiCô
                     TmpContour.Add(Tmp)
                     ' The shared Droite1, Cercle1 and Bézier1 are reset to fresh objects after
                     ' borrowing them for the conversion.
                     Droite1 = New Droite(0, 1)
                 Case "Vallevo.ModuleGéométrie+Cercle"
-                    Dim Cer As Cercle = Obj
-                    Cercle1 = Cer
+                    Cercle1 = Obj
                     Tmp = Cercle1.MiCô
                     TmpContour.Add(Tmp)
                     Cercle1 = New Cercle
                 Case "Vallevo.ModuleGéométrie+Bézier"
-                    Dim Bez As Bézier = Obj
-                    Bézier1 = Bez
+                    Bézier1 = Obj
                     Tmp = Bézier1.MiCô
                     TmpContour.Add(Tmp)
                     Bézier1 = New Bézier
