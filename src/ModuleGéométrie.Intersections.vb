@@ -17,7 +17,7 @@ Partial Module ModuleGéométrie
             delta = d ^ 2 - 4 * c * e
             ' When the line misses the circle, both roots collapse to -d/(2c), the point of the
             ' line nearest the centre.
-            If delta < 0 Then delta = 0     ' Modif pour arrondi
+            If delta < 0 Then delta = 0
             A1.X = (-d + Math.Sqrt(delta)) / (2 * c) : A1.Y = a * A1.X + b
             A2.X = (-d - Math.Sqrt(delta)) / (2 * c) : A2.Y = a * A2.X + b
         Else
@@ -48,10 +48,10 @@ Partial Module ModuleGéométrie
         ' Surf3 returns -1 when the circles do not meet, which makes h negative. Clamping it to 0
         ' puts the candidates on the centre axis, where the radius checks below reject them unless
         ' the circles touch.
-        If h < 0 Then h = 0 ' Modif
+        If h < 0 Then h = 0
         ' a is still the centre distance, the length of V, so Vp has length h and is V turned a
         ' quarter turn in the XY plane.
-        Vp.X = -h * V.Y / a : Vp.Y = h * V.X / a               ' "v" est devenu "Vp" (perpendiculaire)
+        Vp.X = -h * V.Y / a : Vp.Y = h * V.X / a               ' Vp : perpendiculaire à V
         ' With the example above, a becomes sqrt(9 - 5.76) = 1.8, measured from C1.Centre along
         ' the axis joining the centres.
         a = Math.Sqrt(C1.Rayon ^ 2 - h ^ 2)    ' "a" est la longueur du segment entre un point d'intersection et le point sur l'axe des 2 centres situé à "h" de "C1.Centre"
