@@ -10,25 +10,25 @@ Public Class EditeurFormat
     Sub initialisation(ByVal Dessin As Dessin)
         'FORMAT DU DESSIN....................................................
 
-        Dim CouleurFormat As String = ""
+        Dim NomFormat As String = ""
 
         ' The printer size is matched in both orientations; a size not in the table leaves the
         ' prefix empty and shows only the numbers.
-        If LargeurImprimante = 297 And HauteurImprimante = 210 Then CouleurFormat = "A4 "
-        If LargeurImprimante = 210 And HauteurImprimante = 297 Then CouleurFormat = "A4 "
-        If LargeurImprimante = 420 And HauteurImprimante = 297 Then CouleurFormat = "A3 "
-        If LargeurImprimante = 297 And HauteurImprimante = 420 Then CouleurFormat = "A3 "
-        If LargeurImprimante = 594 And HauteurImprimante = 420 Then CouleurFormat = "A2 "
-        If LargeurImprimante = 420 And HauteurImprimante = 594 Then CouleurFormat = "A2 "
-        If LargeurImprimante = 840 And HauteurImprimante = 594 Then CouleurFormat = "A1 "
-        If LargeurImprimante = 594 And HauteurImprimante = 840 Then CouleurFormat = "A1 "
-        If LargeurImprimante = 1188 And HauteurImprimante = 840 Then CouleurFormat = "A0 "
-        If LargeurImprimante = 840 And HauteurImprimante = 1188 Then CouleurFormat = "A0 "
-        If LargeurImprimante = 1680 And HauteurImprimante = 1188 Then CouleurFormat = "HF "
-        If LargeurImprimante = 1188 And HauteurImprimante = 1680 Then CouleurFormat = "HF "
+        If LargeurImprimante = 297 And HauteurImprimante = 210 Then NomFormat = "A4 "
+        If LargeurImprimante = 210 And HauteurImprimante = 297 Then NomFormat = "A4 "
+        If LargeurImprimante = 420 And HauteurImprimante = 297 Then NomFormat = "A3 "
+        If LargeurImprimante = 297 And HauteurImprimante = 420 Then NomFormat = "A3 "
+        If LargeurImprimante = 594 And HauteurImprimante = 420 Then NomFormat = "A2 "
+        If LargeurImprimante = 420 And HauteurImprimante = 594 Then NomFormat = "A2 "
+        If LargeurImprimante = 840 And HauteurImprimante = 594 Then NomFormat = "A1 "
+        If LargeurImprimante = 594 And HauteurImprimante = 840 Then NomFormat = "A1 "
+        If LargeurImprimante = 1188 And HauteurImprimante = 840 Then NomFormat = "A0 "
+        If LargeurImprimante = 840 And HauteurImprimante = 1188 Then NomFormat = "A0 "
+        If LargeurImprimante = 1680 And HauteurImprimante = 1188 Then NomFormat = "HF "
+        If LargeurImprimante = 1188 And HauteurImprimante = 1680 Then NomFormat = "HF "
 
         ' For example, a 210 by 297 printer shows "A4 210 x 297".
-        Imprimante.Text = CouleurFormat + CStr(LargeurImprimante) + " x " + CStr(HauteurImprimante)
+        Imprimante.Text = NomFormat + CStr(LargeurImprimante) + " x " + CStr(HauteurImprimante)
 
         ' A square or portrait sheet selects Portrait; only a strictly wider sheet selects
         ' Paysage.

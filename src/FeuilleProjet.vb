@@ -228,22 +228,22 @@ Public Class FeuilleProjet
                 GAU.Refresh()
                 GAU.HelpProvider1.SetHelpKeyword(GAU, "Planche")
 
-                Dim GAU1 As New Planche
-                GAU1.MdiParent = Fmère
-                GAU1.Dessin1.Matrice = New Double(2, 2) {}
-                GAU1.Dessin1.Matrice(0, 0) = 1
-                GAU1.Dessin1.Matrice(1, 1) = 1
-                GAU1.Dessin1.Matrice(2, 2) = 1
-                GAU1.Dessin1.LargeurPapier = Y
-                GAU1.Dessin1.HauteurPapier = X
-                GAU1.Dessin1.Profondeur = Encombrement
-                GAU1.Show()
+                Dim Dessus As New Planche
+                Dessus.MdiParent = Fmère
+                Dessus.Dessin1.Matrice = New Double(2, 2) {}
+                Dessus.Dessin1.Matrice(0, 0) = 1
+                Dessus.Dessin1.Matrice(1, 1) = 1
+                Dessus.Dessin1.Matrice(2, 2) = 1
+                Dessus.Dessin1.LargeurPapier = Y
+                Dessus.Dessin1.HauteurPapier = X
+                Dessus.Dessin1.Profondeur = Encombrement
+                Dessus.Show()
                 On Error Resume Next
-                GAU1.Formatage()
-                GAU1.Dessin1.Titre = "VUE DE DESSUS"
-                GAU1.Text = "VUE DE DESSUS"
-                GAU1.Refresh()
-                GAU1.HelpProvider1.SetHelpKeyword(GAU1, "Planche")
+                Dessus.Formatage()
+                Dessus.Dessin1.Titre = "VUE DE DESSUS"
+                Dessus.Text = "VUE DE DESSUS"
+                Dessus.Refresh()
+                Dessus.HelpProvider1.SetHelpKeyword(Dessus, "Planche")
             Else
                 Vues4 = New QuatreVues
                 Vues4.MdiParent = Fmère

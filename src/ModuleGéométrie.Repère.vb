@@ -23,22 +23,22 @@ Partial Module ModuleGéométrie
         ' Starting value meaning nothing found yet. Every real distance must be smaller for a
         ' first match to be recorded.
         D = 1000000
-        Dim WtsP As String = ""
+        Dim Trouvé As String = ""
         'Repère les axes globaux
         If InStr(Quoi, "Axe") > 0 Then
             ' Each axis is handled as a point on it, scaled by Echelle. The hit position keeps
             ' only that axis's component of DClick.Pt0.
             DIST = DistPD(New Coordonnées(AxeX.X / Echelle, 0, 0), DClick)
             If DIST < D Then
-                D = DIST : j = 0 : WtsP = "AxeX" : Où = New Coordonnées(DClick.Pt0.X, 0, 0)
+                D = DIST : j = 0 : Trouvé = "AxeX" : Où = New Coordonnées(DClick.Pt0.X, 0, 0)
             End If
             DIST = DistPD(New Coordonnées(0, AxeY.Y / Echelle, 0), DClick)
             If DIST < D Then
-                D = DIST : j = 0 : WtsP = "AxeY" : Où = New Coordonnées(0, DClick.Pt0.Y, 0)
+                D = DIST : j = 0 : Trouvé = "AxeY" : Où = New Coordonnées(0, DClick.Pt0.Y, 0)
             End If
             DIST = DistPD(New Coordonnées(0, 0, AxeZ.Z / Echelle), DClick)
             If DIST < D Then
-                D = DIST : j = 0 : WtsP = "AxeZ" : Où = New Coordonnées(0, 0, DClick.Pt0.Z)
+                D = DIST : j = 0 : Trouvé = "AxeZ" : Où = New Coordonnées(0, 0, DClick.Pt0.Z)
             End If
         End If
         'Repère dans la collection spécifiée
@@ -70,7 +70,7 @@ Partial Module ModuleGéométrie
                             ' The jump below then ends the whole search, so elements later in Dans
                             ' are never examined.
                             If DIST < D Or DIST <= Près Then
-                                D = DIST : j = Dans(i) : WtsP = "Point" : Où = ProjectPtDrt(CoorPt, DClick)
+                                D = DIST : j = Dans(i) : Trouvé = "Point" : Où = ProjectPtDrt(CoorPt, DClick)
                                 If D <= Près Then GoTo FINDESTHEMES
                             End If
                         End If
@@ -79,7 +79,7 @@ Partial Module ModuleGéométrie
                         Dim NewOù As Coordonnées
                         If InStr(Quoi, "Droite") > 0 Then
                             DIST = DistDD(Drt, DClick, False, NewOù)
-                            If DIST < D Then D = DIST : j = Dans(i) : WtsP = "Droite" : Où = NewOù
+                            If DIST < D Then D = DIST : j = Dans(i) : Trouvé = "Droite" : Où = NewOù
                         End If
                         If InStr(Quoi, "Origine") > 0 Then
                             DIST = DistPD(Drt.Origine.Coor, DClick)
@@ -87,14 +87,14 @@ Partial Module ModuleGéométrie
                             ' line body or earlier element. Ends within tolerance therefore win
                             ' over the curve itself.
                             If DIST < D Or DIST <= Près Then
-                                D = DIST : j = Dans(i) : WtsP = "Origine"
+                                D = DIST : j = Dans(i) : Trouvé = "Origine"
                                 Où = Drt.Origine.Coor
                             End If
                         End If
                         If InStr(Quoi, "Extrémité") > 0 Then
                             DIST = DistPD(Drt.Extrémité.Coor, DClick)
                             If DIST < D Or DIST <= Près Then
-                                D = DIST : j = Dans(i) : WtsP = "Extrémité"
+                                D = DIST : j = Dans(i) : Trouvé = "Extrémité"
                                 Où = Drt.Extrémité.Coor
                             End If
                         End If
@@ -109,27 +109,27 @@ Partial Module ModuleGéométrie
                             ' match. Example: Alpha0 = 5.5, Alpha1 = 7.0, Beta = 0.5 gives Beta +
                             ' 2π ≈ 6.78, which is inside the arc.
                             If Beta >= Crc.Alpha0 And Beta <= Crc.Alpha1 Or Beta <= Crc.Alpha0 And Beta >= Crc.Alpha1 Or Beta + 2 * PI >= Crc.Alpha0 And Beta + 2 * PI <= Crc.Alpha1 Or Beta + 2 * PI <= Crc.Alpha0 And Beta + 2 * PI >= Crc.Alpha1 Or Beta - 2 * PI >= Crc.Alpha0 And Beta - 2 * PI <= Crc.Alpha1 Or Beta - 2 * PI <= Crc.Alpha0 And Beta - 2 * PI >= Crc.Alpha1 Then
-                                If DIST < D Then D = DIST : j = Dans(i) : WtsP = "Cercle" : Où = QUOIDUCERCLE
+                                If DIST < D Then D = DIST : j = Dans(i) : Trouvé = "Cercle" : Où = QUOIDUCERCLE
                             End If
                         End If
                         If InStr(Quoi, "Origine") > 0 Then
                             DIST = DistPD(Crc.Points(1), DClick)
                             If DIST < D Or DIST <= Près Then
-                                D = DIST : j = Dans(i) : WtsP = "Origine"
+                                D = DIST : j = Dans(i) : Trouvé = "Origine"
                                 Où = Crc.Points(1)
                             End If
                         End If
                         If InStr(Quoi, "Extrémité") > 0 Then
                             DIST = DistPD(Crc.Points(Crc.Points.Count), DClick)
                             If DIST < D Or DIST <= Près Then
-                                D = DIST : j = Dans(i) : WtsP = "Extrémité"
+                                D = DIST : j = Dans(i) : Trouvé = "Extrémité"
                                 Où = Crc.Points(Crc.Points.Count)
                             End If
                         End If
                         If InStr(Quoi, "Centre") > 0 Then
                             DIST = DistPD(Crc.Centre.Coor, DClick)
                             If DIST < D Or DIST <= Près Then
-                                D = DIST : j = Dans(i) : WtsP = "Centre"
+                                D = DIST : j = Dans(i) : Trouvé = "Centre"
                                 Où = Crc.Centre.Coor
                             End If
                         End If
@@ -138,19 +138,19 @@ Partial Module ModuleGéométrie
                         Dim NewOù As Coordonnées
                         If InStr(Quoi, "Courbe de Bézier") > 0 Then
                             DIST = DistDrtBzr(DClick, Bz, NewOù)
-                            If DIST < D Then D = DIST : j = Dans(i) : WtsP = "Courbe de Bézier" : Où = NewOù
+                            If DIST < D Then D = DIST : j = Dans(i) : Trouvé = "Courbe de Bézier" : Où = NewOù
                         End If
                         If InStr(Quoi, "Origine") > 0 Then
                             DIST = DistPD(Bz(1), DClick)
                             If DIST < D Or DIST <= Près Then
-                                D = DIST : j = Dans(i) : WtsP = "Origine"
+                                D = DIST : j = Dans(i) : Trouvé = "Origine"
                                 Où = Bz(1)
                             End If
                         End If
                         If InStr(Quoi, "Extrémité") > 0 Then
                             DIST = DistPD(Bz(Bz.NbPoints), DClick)
                             If DIST < D Or DIST <= Près Then
-                                D = DIST : j = Dans(i) : WtsP = "Extrémité"
+                                D = DIST : j = Dans(i) : Trouvé = "Extrémité"
                                 Où = Bz(Bz.NbPoints)
                             End If
                         End If
@@ -159,20 +159,20 @@ Partial Module ModuleGéométrie
                         Dim NewOù As Coordonnées
                         If InStr(Quoi, "Courbe MiCô") > 0 Then
                             DIST = DistDrtCLT(DClick, CLT, NewOù)
-                            If DIST < D Then D = DIST : j = Dans(i) : WtsP = "Courbe MiCô" : Où = NewOù
+                            If DIST < D Then D = DIST : j = Dans(i) : Trouvé = "Courbe MiCô" : Où = NewOù
                         End If
                         ' Guards Points(1) and Points(Count) against an empty point list.
                         If InStr(Quoi, "Origine") > 0 AndAlso CLT.Points IsNot Nothing AndAlso CLT.Points.Count > 0 Then
                             DIST = DistPD(CLT.Points(1), DClick)
                             If DIST < D Or DIST <= Près Then
-                                D = DIST : j = Dans(i) : WtsP = "Origine"
+                                D = DIST : j = Dans(i) : Trouvé = "Origine"
                                 Où = CLT.Points(1)
                             End If
                         End If
                         If InStr(Quoi, "Extrémité") > 0 AndAlso CLT.Points IsNot Nothing AndAlso CLT.Points.Count > 0 Then
                             DIST = DistPD(CLT.Points(CLT.Points.Count), DClick)
                             If DIST < D Or DIST <= Près Then
-                                D = DIST : j = Dans(i) : WtsP = "Extrémité"
+                                D = DIST : j = Dans(i) : Trouvé = "Extrémité"
                                 Où = CLT.Points(CLT.Points.Count)
                             End If
                         End If
@@ -184,7 +184,7 @@ Partial Module ModuleGéométrie
                             For ra As Integer = 0 To UBound(SB.Trame, 1)
                                 For co As Integer = 0 To UBound(SB.Trame, 2)
                                     DIST = DistPD(SB.Trame(ra, co), DClick)
-                                    If DIST < D Then D = DIST : j = Dans(i) : WtsP = "Surface Bézier" : Où = SB.Trame(ra, co)
+                                    If DIST < D Then D = DIST : j = Dans(i) : Trouvé = "Surface Bézier" : Où = SB.Trame(ra, co)
                                 Next co
                             Next ra
                         End If
@@ -194,7 +194,7 @@ Partial Module ModuleGéométrie
                             For ra As Integer = 0 To UBound(SB.Trame, 1)
                                 For co As Integer = 0 To UBound(SB.Trame, 2)
                                     DIST = DistPD(SB.Trame(ra, co), DClick)
-                                    If DIST < D Then D = DIST : j = Dans(i) : WtsP = "Surface MiCô" : Où = SB.Trame(ra, co)
+                                    If DIST < D Then D = DIST : j = Dans(i) : Trouvé = "Surface MiCô" : Où = SB.Trame(ra, co)
                                 Next co
                             Next ra
                         End If
@@ -204,7 +204,7 @@ Partial Module ModuleGéométrie
                             DIST = DistPicto(PN, DClick)
                             ' Uses <= unlike the other cases, so a later plane at equal distance
                             ' replaces the earlier match.
-                            If DIST <= D Then D = DIST : j = Dans(i) : WtsP = "Plan" : Où = IntDrtPln(DClick, PN)
+                            If DIST <= D Then D = DIST : j = Dans(i) : Trouvé = "Plan" : Où = IntDrtPln(DClick, PN)
                         End If
                     Case "Vallevo.ModuleGéométrie+Texte"
                         If InStr(Quoi, "Texte") > 0 Then
@@ -214,7 +214,7 @@ Partial Module ModuleGéométrie
                             If Etiquettes(Dans(i)).GetType.ToString = "System.Drawing.Rectangle" Then
                                 Dim TXT As Rectangle = Etiquettes(Dans(i))
                                 If ColonneClick >= TXT.X And ColonneClick <= TXT.X + TXT.Width And LigneClick >= TXT.Y And LigneClick <= TXT.Y + TXT.Height Then
-                                    D = 0 : j = Dans(i) : WtsP = "Texte" : Où = Géométrie(Dans(i)).Position
+                                    D = 0 : j = Dans(i) : Trouvé = "Texte" : Où = Géométrie(Dans(i)).Position
                                 End If
                             End If
                         End If
@@ -223,7 +223,7 @@ Partial Module ModuleGéométrie
                             If Etiquettes(Dans(i)).GetType.ToString = "System.Drawing.Rectangle" Then
                                 Dim Cote0 As Rectangle = Etiquettes(Dans(i))
                                 If ColonneClick >= Cote0.X And ColonneClick <= Cote0.X + Cote0.Width And LigneClick >= Cote0.Y And LigneClick <= Cote0.Y + Cote0.Height Then
-                                    D = 0 : j = Dans(i) : WtsP = "Cote" : Où = Géométrie(Dans(i)).PointTexte.Coor
+                                    D = 0 : j = Dans(i) : Trouvé = "Cote" : Où = Géométrie(Dans(i)).PointTexte.Coor
                                 End If
                             End If
                         End If
@@ -236,7 +236,7 @@ Partial Module ModuleGéométrie
                             ' is not part of the bounds test.
                             Pos = New Coordonnées(Pos.X * Cos(-Símb.Orientation) - Pos.Y * Sin(-Símb.Orientation), Pos.X * Sin(-Símb.Orientation) + Pos.Y * Cos(-Símb.Orientation), Pos.Z)
                             If Pos.X > Símb.Xmin And Pos.X < Símb.Xmax And Pos.Y > Símb.Ymin And Pos.Y < Símb.Ymax Then
-                                D = 0 : j = Dans(i) : WtsP = "Symbole" : Où = Pclick
+                                D = 0 : j = Dans(i) : Trouvé = "Symbole" : Où = Pclick
                             End If
                         End If
                 End Select
@@ -244,7 +244,7 @@ Partial Module ModuleGéométrie
 SuivantGom:
         Next i
 FINDESTHEMES:
-        Quoi = WtsP ' Retourne une string de ce qui a été trouvé
+        Quoi = Trouvé ' Retourne une string de ce qui a été trouvé
         ' Quoi is both the input filter, matched by substring so one string can request several
         ' kinds, and the output. Où is only written when something beats the current best, so
         ' otherwise it keeps the caller's value.

@@ -397,26 +397,26 @@ Partial Public Class Planche
                     Case "Interface SVG"
                         ' Exit Select, unlike Exit Sub, still reaches the Refresh at 451.
                         If Contour.Count = 0 Then Exit Select
-                        Dim GétionnaireDeFenêtres1 As New SaveFileDialog
+                        Dim DialogueSVG As New SaveFileDialog
                         AfficheInfoBulle("Interface graphique vectoriel")
                         HelpProvider1.SetHelpKeyword(Me, _
                                 "Sortie interface SVG")
-                        GétionnaireDeFenêtres1.InitialDirectory = Fmère.DernierChemin
-                        GétionnaireDeFenêtres1.FileName = Fmère.Racine
-                        GétionnaireDeFenêtres1.Title = "ENREGISTRER DES CONTOURS VECTORISES"
-                        GétionnaireDeFenêtres1.Filter = "Fichiers de graphique vectoriel (*.svg)|*.svg"
-                        If GétionnaireDeFenêtres1.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        DialogueSVG.InitialDirectory = Fmère.DernierChemin
+                        DialogueSVG.FileName = Fmère.Racine
+                        DialogueSVG.Title = "ENREGISTRER DES CONTOURS VECTORISES"
+                        DialogueSVG.Filter = "Fichiers de graphique vectoriel (*.svg)|*.svg"
+                        If DialogueSVG.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             ' An exact string comparison, so only the lowercase .svg extension is
                             ' accepted.
-                            If System.IO.Path.GetExtension(GétionnaireDeFenêtres1.FileName) = ".svg" Then
-                                InterfaceSVG(GétionnaireDeFenêtres1.FileName)
+                            If System.IO.Path.GetExtension(DialogueSVG.FileName) = ".svg" Then
+                                InterfaceSVG(DialogueSVG.FileName)
                             Else
-                                MsgBox(System.IO.Path.GetFileName(GétionnaireDeFenêtres1.FileName) & vbCr & "Nom de fichier incorrect" & vbCr & "(extension .SVG attendue)", MsgBoxStyle.Critical, "FICHIER")
+                                MsgBox(System.IO.Path.GetFileName(DialogueSVG.FileName) & vbCr & "Nom de fichier incorrect" & vbCr & "(extension .SVG attendue)", MsgBoxStyle.Critical, "FICHIER")
                             End If
                         End If
                         ' The dialog is disposed, and the contour and selection cleared, whether
                         ' the file was saved or cancelled.
-                        GétionnaireDeFenêtres1.Dispose()
+                        DialogueSVG.Dispose()
                         Contour = New Collection
                         Sauf = New Collection
                         EntitésSélectionnées = New Collection

@@ -443,15 +443,15 @@ Partial Public Class Planche
         HelpProvider1.SetHelpKeyword(Me, "Nombre de décimales (Editer une cote)")
 
         Dim D As Integer
-        Dim FSenêtre As New EditeurNombre()
+        Dim EditeurDécimales As New EditeurNombre()
 
         ' Decimals are the characters after "0.". For example, "0.##" gives 4 - 2 = 2.
-        FSenêtre.Compteur.Value = FormatCote.Length - 2
-        FSenêtre.Text = "COTATION"
-        FSenêtre.Texte.Text = "Nombre de décimales par défaut"
+        EditeurDécimales.Compteur.Value = FormatCote.Length - 2
+        EditeurDécimales.Text = "COTATION"
+        EditeurDécimales.Texte.Text = "Nombre de décimales par défaut"
 
-        If FSenêtre.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            D = CInt(FSenêtre.Compteur.Value)
+        If EditeurDécimales.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            D = CInt(EditeurDécimales.Compteur.Value)
 
             ' D = 3 builds "0.###". The text is cleared so the number is shown again in the new
             ' format.
@@ -465,7 +465,7 @@ Partial Public Class Planche
             Voir(Cote1)
         End If
 
-        FSenêtre.Dispose()
+        EditeurDécimales.Dispose()
 
     End Sub
 

@@ -28,7 +28,7 @@ Partial Public Class Planche
         Me.HelpProvider1.SetHelpKeyword(Me, "Miroir")
 
         'Vérification : pas d'élément cote-texte-zone-symbole
-        Dim Traité As Boolean = False
+        Dim AvecAnnotations As Boolean = False
         Me.ContextMenu = Nothing
 
         ' Only elements whose Tag equals this sheet's Tag count. The match is on full type-name
@@ -37,21 +37,21 @@ Partial Public Class Planche
             Select Case g.GetType.ToString
                 Case "Vallevo.ModuleGéométrie+Cote"
                     Dim Elément As Cote = g
-                    If Elément.Tag = Me.Tag Then Traité = True
+                    If Elément.Tag = Me.Tag Then AvecAnnotations = True
                 Case "Vallevo.ModuleGéométrie+Texte"
                     Dim Elément As Texte = g
-                    If Elément.Tag = Me.Tag Then Traité = True
+                    If Elément.Tag = Me.Tag Then AvecAnnotations = True
                 Case "Vallevo.ModuleGéométrie+Zone"
                     Dim Elément As Zone = g
-                    If Elément.Tag = Me.Tag Then Traité = True
+                    If Elément.Tag = Me.Tag Then AvecAnnotations = True
                 Case "Vallevo.ModuleGéométrie+Symbole"
                     Dim Elément As Symbole = g
-                    If Elément.Tag = Me.Tag Then Traité = True
+                    If Elément.Tag = Me.Tag Then AvecAnnotations = True
             End Select
         Next g
 
         'On ne sélectionne pas d'élement cote-texte-zone-symbole
-        If Traité Then
+        If AvecAnnotations Then
             MsgBox("On ne peut pas retourner un dessin s'il contient des cotes, textes, symboles ou zones", MsgBoxStyle.Information, "ATTENTION")
 
         Else

@@ -182,8 +182,8 @@ Partial Public Class Planche
 
             ' Matrice(0, 0) holds the ratio. Example: ratio 2 turns radius 5 into 10.
             Entité.Rayon = Entité.Rayon * Transformation.Matrice(0, 0)
-            Dim Coordonnées = Déplace(Entité.Centre.Coor, Transformation.Matrice, Transformation.Vecteur)
-            Entité.Vecteur = New Vecteur(Coordonnées.X, Coordonnées.Y, Coordonnées.Z)
+            Dim NouveauCentre = Déplace(Entité.Centre.Coor, Transformation.Matrice, Transformation.Vecteur)
+            Entité.Vecteur = New Vecteur(NouveauCentre.X, NouveauCentre.Y, NouveauCentre.Z)
             Entité.Valider()
 
         ElseIf TypeEntité = "Vallevo.ModuleGéométrie+Cercle" And Transformation.Typ = "Affinité" Then

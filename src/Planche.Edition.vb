@@ -431,7 +431,7 @@ Partial Public Class Planche
 
 
     Private Sub MPlancheRotation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MPlancheRotation.Click
-        Dim PasCote As Boolean = False
+        Dim AvecAnnotations As Boolean = False
         Me.HelpProvider1.SetHelpKeyword(Me, "Rotation planche")
         'Pivoter une planche (Cotes absentes)
 
@@ -441,19 +441,19 @@ Partial Public Class Planche
             Select Case Cet.GetType.ToString
                 Case "Vallevo.ModuleGéométrie+Cote"
                     Dim Obj As ModuleGéométrie.Cote = CType(Cet, Cote)
-                    If Obj.Tag = Me.Tag Then PasCote = True
+                    If Obj.Tag = Me.Tag Then AvecAnnotations = True
                 Case "Vallevo.ModuleGéométrie+Texte"
                     Dim Obj As ModuleGéométrie.Texte = CType(Cet, Texte)
-                    If Obj.Tag = Me.Tag Then PasCote = True
+                    If Obj.Tag = Me.Tag Then AvecAnnotations = True
                 Case "Vallevo.ModuleGéométrie+Zone"
                     Dim Obj As ModuleGéométrie.Zone = CType(Cet, Zone)
-                    If Obj.Tag = Me.Tag Then PasCote = True
+                    If Obj.Tag = Me.Tag Then AvecAnnotations = True
                 Case "Vallevo.ModuleGéométrie+Symbole"
                     Dim Obj As ModuleGéométrie.Symbole = CType(Cet, Symbole)
-                    If Obj.Tag = Me.Tag Then PasCote = True
+                    If Obj.Tag = Me.Tag Then AvecAnnotations = True
             End Select
         Next
-        If PasCote Then
+        If AvecAnnotations Then
             MsgBox("On ne peut pas pivoter un dessin s'il contient des cotes, textes, symboles ou zones", MsgBoxStyle.Information, "ATTENTION")
         Else
             ' This local array has the name of the module routine, so the call must stay qualified

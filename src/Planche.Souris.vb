@@ -177,12 +177,12 @@ Partial Public Class Planche
                             Symbole1.LienRéférent.Add(élément, , , )
                             Exit Select
                         Case "Vallevo.ModuleGéométrie+Cercle"
-                            Dim VersCin As Cercle = Symbole1.LienRéférent.Item(3)
+                            Dim CercleSupport As Cercle = Symbole1.LienRéférent.Item(3)
                             Dim élément As New Coordonnées(H, V, Dessin1.Profondeur)
-                            Dim U As Double = VersCin.AlphaPoint(élément)
+                            Dim U As Double = CercleSupport.AlphaPoint(élément)
                             'Si Point est entre Alpha0 et Alpha1: dépôser le Point
-                            If (U > VersCin.Alpha0 And U < VersCin.Alpha1) Or (U > VersCin.Alpha1 And U < VersCin.Alpha0) Then
-                                élément = VersCin.PointAlpha(U)
+                            If (U > CercleSupport.Alpha0 And U < CercleSupport.Alpha1) Or (U > CercleSupport.Alpha1 And U < CercleSupport.Alpha0) Then
+                                élément = CercleSupport.PointAlpha(U)
                                 Symbole1.LienRéférent.Remove(4)
                                 Symbole1.LienRéférent.Add(élément, , , )
                             End If
@@ -213,12 +213,12 @@ Partial Public Class Planche
                             Symbole1.LienPrincipal.Add(élément, , , )
                             Exit Select
                         Case "Vallevo.ModuleGéométrie+Cercle"
-                            Dim VersCin As Cercle = Symbole1.LienPrincipal.Item(3)
+                            Dim CercleSupport As Cercle = Symbole1.LienPrincipal.Item(3)
                             Dim élément As New Coordonnées(H, V, Dessin1.Profondeur)
-                            Dim U As Double = VersCin.AlphaPoint(élément)
+                            Dim U As Double = CercleSupport.AlphaPoint(élément)
                             'Si Point est entre Alpha0 et Alpha1: dépôser le Point
-                            If (U > VersCin.Alpha0 And U < VersCin.Alpha1) Or (U > VersCin.Alpha1 And U < VersCin.Alpha0) Then
-                                élément = VersCin.PointAlpha(U)
+                            If (U > CercleSupport.Alpha0 And U < CercleSupport.Alpha1) Or (U > CercleSupport.Alpha1 And U < CercleSupport.Alpha0) Then
+                                élément = CercleSupport.PointAlpha(U)
                                 Symbole1.LienPrincipal.Remove(4)
                                 Symbole1.LienPrincipal.Add(élément, , , )
                             End If

@@ -35,7 +35,7 @@ Partial Public Class QuatreVues
     Private Sub MnuModifCourbeMiCôSurfSens_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuModifCourbeMiCôSurfSens.Click
         'Inverser le sens d'une courbe polynomiale
         Dim Lieu As New Collection, Tan0 As New Collection, Tan1 As New Collection
-        Dim Soucis As Coordonnées
+        Dim Tg As Coordonnées
         Dim i As Integer
         For i = 1 To CourbeLT1.Lieu.Count
             ' Reversal example: with 4 points, new point 1 is old point 4 and new point 4 is old
@@ -45,12 +45,12 @@ Partial Public Class QuatreVues
         ' Both tangent lists are walked with the count of Tangentes0, so Tangentes1 must hold at
         ' least as many entries or Item raises an error.
         For i = 1 To CourbeLT1.Tangentes0.Count
-            Soucis = CourbeLT1.Tangentes0.Item(CourbeLT1.Tangentes0.Count + 1 - i)
+            Tg = CourbeLT1.Tangentes0.Item(CourbeLT1.Tangentes0.Count + 1 - i)
             ' Reversed end tangents are negated and become the start tangents (and start becomes
             ' end), so each segment keeps its shape while running the other way.
-            Tan1.Add(New Coordonnées(-Soucis.X, -Soucis.Y, -Soucis.Z))
-            Soucis = CourbeLT1.Tangentes1.Item(CourbeLT1.Tangentes1.Count + 1 - i)
-            Tan0.Add(New Coordonnées(-Soucis.X, -Soucis.Y, -Soucis.Z))
+            Tan1.Add(New Coordonnées(-Tg.X, -Tg.Y, -Tg.Z))
+            Tg = CourbeLT1.Tangentes1.Item(CourbeLT1.Tangentes1.Count + 1 - i)
+            Tan0.Add(New Coordonnées(-Tg.X, -Tg.Y, -Tg.Z))
         Next
         ' The lists are swapped in only after the reversed copies are built, so the loops read the
         ' old order throughout. Valider then runs on the new data.
