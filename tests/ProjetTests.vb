@@ -178,17 +178,11 @@ Public Class ProjetTests
     Public Sub NouveauProjet(Genre As String, NombrePlanches As Integer, NombreVues3D As Integer)
         Dim Feuilles As New List(Of Planche), Vues3D As Integer, Format As String = ""
         Sur(Sub()
-                Dim T As Timer = Répondre(Sub(f)
-                                              Dim Projet As FeuilleProjet = TryCast(f, FeuilleProjet)
-                                              If Projet Is Nothing Then f.DialogResult = DialogResult.OK : Exit Sub
-                                              Format = Projet.Imprimante.Text
-                                              Dim Choix As RadioButton = If(Genre = "Recommandé", Projet.Recommandé, If(Genre = "Initié", Projet.Initié, Projet.Avancé))
-                                              Choix.Checked = True
-                                              Projet.TabControl1.SelectedTab = Projet.TabPage5
-                                              Projet.BoutonValider.PerformClick()
-                                          End Sub)
-                Fmère.MnuFichierNouveau.PerformClick()
-                T.Dispose()
+                NouveauParLeDialogue(Sub(Projet)
+                                         Format = Projet.Imprimante.Text
+                                         Dim Choix As RadioButton = If(Genre = "Recommandé", Projet.Recommandé, If(Genre = "Initié", Projet.Initié, Projet.Avancé))
+                                         Choix.Checked = True
+                                     End Sub)
                 Feuilles = Planches()
                 Vues3D = Fmère.MdiChildren.OfType(Of QuatreVues).Count
             End Sub)
@@ -204,6 +198,22 @@ Public Class ProjetTests
     End Sub
 
     ''' <summary>
+    ''' Fichier > Nouveau on the program's thread: Réglage reads or sets the project dialog, which
+    ''' is then validated from its Création tab; any other dialog is answered OK.
+    ''' </summary>
+    Private Shared Sub NouveauParLeDialogue(Réglage As Action(Of FeuilleProjet))
+        Dim T As Timer = Répondre(Sub(f)
+                                      Dim Projet As FeuilleProjet = TryCast(f, FeuilleProjet)
+                                      If Projet Is Nothing Then f.DialogResult = DialogResult.OK : Exit Sub
+                                      Réglage(Projet)
+                                      Projet.TabControl1.SelectedTab = Projet.TabPage5
+                                      Projet.BoutonValider.PerformClick()
+                                  End Sub)
+        Fmère.MnuFichierNouveau.PerformClick()
+        T.Dispose()
+    End Sub
+
+    ''' <summary>
     ''' A project in a unit of 2.5 mm: Fichier > Nouveau opens on that unit, with the size shown
     ''' in it, and Valider keeps it.
     ''' </summary>
@@ -213,16 +223,10 @@ Public Class ProjetTests
         Dim AncienneUnité As Double = Unité
         Sur(Sub()
                 Unité = 2.5
-                Dim T As Timer = Répondre(Sub(f)
-                                              Dim Projet As FeuilleProjet = TryCast(f, FeuilleProjet)
-                                              If Projet Is Nothing Then f.DialogResult = DialogResult.OK : Exit Sub
-                                              Montrée = If(Projet.UnitéAutre.Checked, Projet.mmUnité.Text, "")
-                                              Taille = Projet.TextBoxTaille.Text
-                                              Projet.TabControl1.SelectedTab = Projet.TabPage5
-                                              Projet.BoutonValider.PerformClick()
-                                          End Sub)
-                Fmère.MnuFichierNouveau.PerformClick()
-                T.Dispose()
+                NouveauParLeDialogue(Sub(Projet)
+                                         Montrée = If(Projet.UnitéAutre.Checked, Projet.mmUnité.Text, "")
+                                         Taille = Projet.TextBoxTaille.Text
+                                     End Sub)
                 Gardée = Unité
                 Largeur = Espace.Xmaxi
                 Unité = AncienneUnité
