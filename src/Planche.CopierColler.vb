@@ -91,6 +91,8 @@ Partial Public Class Planche
         ' FigureMax() is read once before any element is added, so every element of one paste gets
         ' the same offset.
         Dim NumFig As Integer = FigureMax()
+        ' A link of 0 (no figure) stays 0, so a free element stays free once pasted.
+        Dim LienCollé As Func(Of Long, Long) = Function(Lien) If(Lien = 0, 0, Lien + NumFig)
         HelpProvider1.SetHelpKeyword(Me, "Coller")
         Me.ContextMenu = Nothing
 
@@ -119,7 +121,7 @@ Partial Public Class Planche
                             ' Figure links are shifted past the highest figure number in this
                             ' project so pasted figures do not merge with existing ones. For
                             ' example, Lien 2 with FigureMax() = 5 gives 7.
-                            NouvFigure = If(ModuleGlobal.Point1.Lien = 0, 0, ModuleGlobal.Point1.Lien + NumFig)
+                            NouvFigure = LienCollé(ModuleGlobal.Point1.Lien)
                             P = Déplace(ModuleGlobal.Point1.Coor, Dessin1.Matrice, Nothing)
                             ' The element is moved into the sheet frame, and Z is compared with
                             ' Profondeur to a tolerance of 1e-7. The point is rebuilt in the
@@ -137,7 +139,7 @@ Partial Public Class Planche
                             Dim D As Droite
                             Dim NouvFigure As Long
                             ModuleGlobal.Droite1 = CType(Élément, Droite)
-                            NouvFigure = If(ModuleGlobal.Droite1.Lien = 0, 0, ModuleGlobal.Droite1.Lien + NumFig)
+                            NouvFigure = LienCollé(ModuleGlobal.Droite1.Lien)
                             D = CType(Monter(ModuleGlobal.Droite1, Dessin1.Matrice, Nothing), Droite)
                             If Math.Abs(D.Pt0.Z - Dessin1.Profondeur) >= 0.0000001 Or Math.Abs(D.Pt1.Z - Dessin1.Profondeur) >= 0.0000001 Then
                                 ' Both ends are forced to the sheet depth even when only one was
@@ -156,7 +158,7 @@ Partial Public Class Planche
                             Dim P As Coordonnées
                             Dim NouvFigure As Long
                             ModuleGlobal.Cercle1 = CType(Élément, Cercle)
-                            NouvFigure = If(ModuleGlobal.Cercle1.Lien = 0, 0, ModuleGlobal.Cercle1.Lien + NumFig)
+                            NouvFigure = LienCollé(ModuleGlobal.Cercle1.Lien)
                             C = CType(Monter(ModuleGlobal.Cercle1, Dessin1.Matrice, Nothing), Cercle)
                             ' When |Matrice(2,2)| is within 1e-7 of 1, the circle is kept as a
                             ' Cercle and only its centre depth is corrected. Any other circle is
@@ -196,7 +198,7 @@ Partial Public Class Planche
                             Dim P As Coordonnées
                             Dim NouvFigure As Long
                             CLT = CType(Élément, CourbeLT)
-                            NouvFigure = If(CLT.Lien = 0, 0, CLT.Lien + NumFig)
+                            NouvFigure = LienCollé(CLT.Lien)
                             ' The curve is read in the sheet frame. The copy is built at the sheet
                             ' depth, then put back in the global frame by Démonter.
                             L = CType(Monter(CLT, Dessin1.Matrice, Nothing), CourbeLT)
@@ -243,7 +245,7 @@ Partial Public Class Planche
                             Dim P As Coordonnées
                             Dim NouvFigure As Long
                             B = CType(Élément, Bézier)
-                            NouvFigure = If(B.Lien = 0, 0, B.Lien + NumFig)
+                            NouvFigure = LienCollé(B.Lien)
                             C = CType(Monter(B, Dessin1.Matrice, Nothing), Bézier)
                             ModuleGlobal.Bézier1 = New Bézier(New Collection)
                             P = Nothing
