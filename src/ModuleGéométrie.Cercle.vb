@@ -628,7 +628,6 @@ fin:
                 Alpha_ = (Me.Alpha1 - Me.Alpha0) / Int((Me.Alpha1 - Me.Alpha0) / Alpha_)
                 If Math.Abs(Me.Alpha1 - Me.Alpha0) / Alpha_ < 4 Then Alpha_ = Math.Abs(Me.Alpha1 - Me.Alpha0) / 4
                 If Alpha0 > Alpha1 Then Alpha_ = -Alpha_
-                Points = New Collection
                 ' Points and tangents are sampled together. The exact end is added after stopping
                 ' half a step early.
                 For Iso = Alpha0 To Alpha1 - Alpha_ / 2 Step Alpha_

@@ -306,7 +306,14 @@ Partial Public Class Planche
             EE.Nombre = Math.Abs(Cercle1.Rayon - ModuleGéométrie.DistPP(Point1.Coor, Cercle1.Centre.Coor))
             ' The sign typed is dropped, so Point1 alone decides whether the new circle lies
             ' inside or outside.
-            If EE.ShowDialog() = DialogResult.OK Then Cercle1 = Cercle1.Parallèle(Math.Abs(EE.Nombre), Point1.Coor, Dessin1)
+            If EE.ShowDialog() = DialogResult.OK Then
+                Cercle1 = Cercle1.Parallèle(Math.Abs(EE.Nombre), Point1.Coor, Dessin1)
+            Else
+                Cercle1 = New ModuleGéométrie.Cercle(0, 2 * Math.PI)
+                Point1 = Nothing
+                EntitésSélectionnées = New Collection
+                Refresh()
+            End If
             EE.Dispose()
 
             If Cercle1.Rayon > 0.001 Then

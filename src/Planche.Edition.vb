@@ -66,7 +66,7 @@ Partial Public Class Planche
                             ' circle and the view is built and its third diagonal term tested.
                             Dim V1(2, 2) As Double
                             ModuleGéométrie.ProdMat(V1, Géométrie(J).Matrice, Me.Dessin1.Matrice)
-                            If Math.Abs(V1(2, 2)) - 1 <= 0.000001 Then
+                            If Math.Abs(Math.Abs(V1(2, 2)) - 1) <= 0.000001 Then
                                 Effacés.Add(J)
                             End If
                         End If

@@ -46,6 +46,13 @@ Public Class PlancheRèglesTests
         Clic(P, 0, 30, Sub(f) Proche(20, CType(f, EditeurLongueur).Nombre))
         Assert.Equal(3, Géométrie.Count)
         Proche(30, CType(Géométrie(3), Cercle).Rayon)
+        ' Cancelled, the distance adds nothing, and the next clicks start a new circle.
+        Clic(P, 10, 0)
+        Clic(P, 0, 30, Nothing, DialogResult.Cancel)
+        Assert.Equal(3, Géométrie.Count)
+        Clic(P, 30, 0)
+        Clic(P, 0, 10)
+        Proche(10, CType(Géométrie(4), Cercle).Rayon)
     End Sub
 
     <Fact>

@@ -82,6 +82,14 @@ Public Class PlancheTravauxTests
         Menu(P.MnuAffichage, P.MnuAffichageRappeler)
         Clic(P, -30, -40)
         Assert.True(CType(Géométrie(1), CourbeLT).Visible)
+        ' A hidden circle centred on the sheet but across it is not the sheet's to recall.
+        Droite(P, 0, 0, 100, 0)
+        Droite(P, 0, 0, 0, 50)
+        Dim Travers As New Cercle(CType(Géométrie(2), Droite), New Point3D(CType(Géométrie(3), Droite).Pt1))
+        Travers.Visible = False
+        Géométrie.Add(Travers)
+        Sur(Sub() P.MnuAffichage.PerformSelect())
+        Assert.False(P.MnuAffichageRappeler.Enabled)
     End Sub
 
     <Fact>
